@@ -7,6 +7,51 @@ Imports Ionic.Zip
 Partial Public Class FS_Installer
     Inherits Form
 
+    ''' <summary>
+    ''' Lays out the option panels top to bottom below the compatibility group, each from the y the one
+    ''' before returns, and fits the form's height to them. Run it while the form is shown: the panels
+    ''' read Visible.
+    ''' </summary>
+    Private Sub ConfigurePanel(ByVal bCheck As Boolean)
+        Dim nY As Integer, nY_Rows As Integer, nX As Integer
+
+        ConfigurePanel_Addons()
+        nY = gbCompatibility.Location.Y + gbCompatibility.Height + FontHeight \ 2
+        gbCompatibility_Addons.Location = New Point((ClientSize.Width - gbCompatibility_Addons.Width) \ 2, nY)
+        nY += gbCompatibility_Addons.Height + FontHeight
+
+        ' the optional scenery header stands above the scenery, static aircraft and lights rows
+        lblOptionalScenery.Location = New Point((ClientSize.Width - lblOptionalScenery.Width) \ 2, nY)
+        chkSaveAll.Location = New Point(ClientSize.Width - nMARGIN - chkSaveAll.Width, nY)
+        ' each panel returns one font height below the top of its last row: a second one clears the row
+        nY_Rows = ConfigurePanel_OptionalScenery(bCheck, nY + FontHeight * 2) + FontHeight
+        ' without the header there are no rows either, and the next panel moves up
+        If lblOptionalScenery.Visible Then nY = nY_Rows
+
+        If CUSTOM_LIGHTS Then
+            ConfigurePanel_Lights()
+            nX = (ClientSize.Width - (lblLights.Width + 10 + gbLights.Width)) \ 2
+            lblLights.Location = New Point(nX, nY + (gbLights.Height - lblLights.Height) \ 2)
+            gbLights.Location = New Point(nX + lblLights.Width + 10, nY)
+            nY += gbLights.Height + FontHeight
+        End If
+
+        nY = ConfigurePanel_CustomAI(bCheck, nY) + FontHeight
+
+        ' Scenery Library, then the closing row
+        lblSL_Name.Location = New Point(nMARGIN, nY + (tbSL_Name.Height - lblSL_Name.Height) \ 2)
+        tbSL_Name.Location = New Point(lblSL_Name.Location.X + lblSL_Name.Width + FontHeight \ 2, nY)
+        tbSL_Name.Width = ClientSize.Width - nMARGIN - tbSL_Name.Location.X
+        nY += tbSL_Name.Height + FontHeight \ 2
+        chkSL_Update.Location = New Point(nMARGIN, nY)
+        chkSL_Backup.Location = New Point(chkSL_Update.Location.X + chkSL_Update.Width + SPACING_CHK, nY)
+        nY += chkSL_Update.Height + FontHeight
+        chkDelTemp.Location = New Point(nMARGIN, nY + (btnInstall.Height - chkDelTemp.Height) \ 2)
+        btnInstall.Location = New Point(ClientSize.Width - nMARGIN - btnInstall.Width, nY)
+
+        ClientSize = New Size(ClientSize.Width, nY + btnInstall.Height + FontHeight)
+    End Sub
+
     Private Function ConfigurePanel_Addons() As Integer
         ' configure the Compatibility panel
         ' return the vertical size of the panel

@@ -363,7 +363,7 @@ Partial Public Class FS_Installer
 
 #Region "Key Down Enter"
 
-   Private Sub KeyDown_Enter(sender As Object, e As KeyEventArgs)
+   Private Sub KeyDown_Enter(sender As Object, e As KeyEventArgs) Handles tbPath_FS.KeyDown, tbPath_Install.KeyDown, tbPath_AC.KeyDown, tbSL_Name.KeyDown
 
       ' Enter moves focus to the install button rather than pressing it.
       If e.KeyCode = Keys.Enter Then btnInstall.Focus()
@@ -419,7 +419,7 @@ Partial Public Class FS_Installer
 
    End Function
 
-   Private Sub rbFS_Click(sender As Object, e As EventArgs)
+   Private Sub rbFS_Click(sender As Object, e As EventArgs) Handles rbFS9.Click, rbFSX.Click, rbPv1.Click, rbPv2.Click
 
       ' During startup the simulator switch is skipped, but the resets below still run and
       ' bStartup is cleared.
@@ -512,7 +512,7 @@ Partial Public Class FS_Installer
             rbCompatibility_Single.Checked = True
             CheckCurrentStatus()
          Else
-            MsgBox("The Installer was unable to find " & sVer_Name & ".")
+            MsgBox("The Installer was unable to find " & CType(sender, RadioButton).Text & ".")
          End If
 
          ConfigurePanel(True)
@@ -525,7 +525,7 @@ Partial Public Class FS_Installer
 
    End Sub
 
-   Private Sub GetFSFolder(sender As Object, e As EventArgs)
+   Private Sub GetFSFolder(sender As Object, e As EventArgs) Handles btnPath_FS.Click, tbPath_FS.Leave
 
       Dim sAppVer, sEXEVer As String
       sAppVer = ""
@@ -577,7 +577,7 @@ Partial Public Class FS_Installer
    ''' CheckedChanged fires on the button being cleared as well as the one being set. Acting only on
    ''' the checked one makes this run once per change.
    ''' </summary>
-   Private Sub rbFor_CheckedChanged(sender As Object, e As EventArgs)
+   Private Sub rbFor_CheckedChanged(sender As Object, e As EventArgs) Handles rbNew.CheckedChanged, rbUpdate.CheckedChanged
 
       If CType(sender, RadioButton).Checked Then
 

@@ -9,7 +9,7 @@ Partial Public Class FS_Installer
     ''' Handles all six custom AI checkboxes. When an AI set needs the HTAI Cessnas payware, it
     ''' warns once per set, and EnableControls runs whether the box was checked or cleared.
     ''' </summary>
-    Private Sub chkAI_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkAI_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkCustomAI_1.Click, chkCustomAI_2.Click, chkCustomAI_3.Click, chkCustomAI_4.Click, chkCustomAI_5.Click, chkCustomAI_6.Click
         Dim sHTAICessnas_Array = Split(HTAI_CESSNAS, "|")
         Dim sHTAICessnas_Warning_Issued_Array = Split(sHTAICessnas_Warning_Issued, "|")
         Dim sAI As String
@@ -72,7 +72,7 @@ Partial Public Class FS_Installer
         Call EnableControls()
     End Sub
 
-    Private Sub btnPath_Install_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnPath_Install_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPath_Install.Click, tbPath_Install.Leave
         Dim sFolder As String = ""
 
         If sender Is btnPath_Install Then
@@ -177,7 +177,7 @@ Partial Public Class FS_Installer
         End If
     End Sub
 
-    Private Sub GetACFolder(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub GetACFolder(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPath_AC.Click, tbPath_AC.Leave
         ' Taken before the dialog so that a failed folder creation can restore the last good path
         ' for the selected simulator.
         Dim sFolder_Prev As String = ""
@@ -253,7 +253,7 @@ Partial Public Class FS_Installer
         Call EnableControls()
     End Sub
 
-    Private Sub chkInstallACs_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkInstallACs_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkInstallACs.CheckedChanged
         Dim listACTopFolders As New List(Of String)
 
         ' The top folders are collected on every change, even when no check follows.
@@ -439,13 +439,13 @@ Partial Public Class FS_Installer
     End Function
 
 
-    Private Sub rbCompatibility_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub rbCompatibility_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbCompatibility_Single.Click, rbCompatibility_Multiple.Click
         Call ConfigurePanel(False)
         Call FindAddons()
         Call EnableControls()
     End Sub
 
-    Private Sub chkUT_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkUT_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkUT.Click, rbUT.Click
         ' AndAlso shows the prompt only when the add-on was not detected. The undo applies to
         ' whichever control raised the event, and only while it is checked.
         If ((sVer = VER_FS9 And Not bInstalled_UT_FS9) Or (sVer = VER_FSX And Not bInstalled_UT_FSX)) AndAlso SkipCompatibility("Ultimate Terrain") Then
@@ -461,7 +461,7 @@ Partial Public Class FS_Installer
         Call EnableControls()
     End Sub
 
-    Private Sub chkORBX_PNW_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkORBX_PNW_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPNW.Click, rbPNW.Click
         If Not bInstalled_ORBX_PNW AndAlso SkipCompatibility("ORBX FTX NA") Then
             If sender Is chkPNW And chkPNW.Checked Then
                 chkPNW.Checked = False
@@ -475,7 +475,7 @@ Partial Public Class FS_Installer
         Call EnableControls()
     End Sub
 
-    Private Sub chkVanPlus_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkVanPlus_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkVanPlus.Click, rbVanPlus.Click
         If Not bInstalled_VanPlus AndAlso SkipCompatibility("Vancouver+") Then
             If sender Is chkVanPlus And chkVanPlus.Checked Then
                 chkVanPlus.Checked = False
@@ -489,7 +489,7 @@ Partial Public Class FS_Installer
         Call EnableControls()
     End Sub
 
-    Private Sub chkVicPlus_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkVicPlus_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkVicPlus.Click, rbVicPlus.Click
         ' Under Pv2 no prompt is shown.
         If ((sVer = VER_FS9 And Not bInstalled_VicPlus_FS9) _
                 Or (sVer = VER_FSX And Not (bInstalled_VicPlus_V7 Or bInstalled_VicPlus_V8)) _
@@ -507,7 +507,7 @@ Partial Public Class FS_Installer
         Call EnableControls()
     End Sub
 
-    Private Sub chkBCRoads_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkBCRoads_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkBCRoads.Click, rbBCRoads.Click
         If Not bInstalled_BCRoads AndAlso SkipCompatibility("BC Roads") Then
             If sender Is chkBCRoads And chkBCRoads.Checked Then
                 chkBCRoads.Checked = False
@@ -521,7 +521,7 @@ Partial Public Class FS_Installer
         Call EnableControls()
     End Sub
 
-    Private Sub chkEVIs_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkEVIs_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkEVI.Click, rbEVI.Click
         If Not bInstalled_EVI AndAlso SkipCompatibility("EVI Shorelines") Then
             If sender Is chkEVI And chkEVI.Checked Then
                 chkEVI.Checked = False
@@ -536,7 +536,7 @@ Partial Public Class FS_Installer
     End Sub
 
 
-    Private Sub chkOptions_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkOptions_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkOptionalScenery_1.CheckedChanged, chkOptionalScenery_2.CheckedChanged, chkOptionalScenery_3.CheckedChanged, chkOptionalScenery_4.CheckedChanged, chkOptionalScenery_5.CheckedChanged, chkOptionalScenery_6.CheckedChanged, chkOptionalScenery_7.CheckedChanged, chkOptionalScenery_8.CheckedChanged, chkStaticAC_1.CheckedChanged, chkStaticAC_2.CheckedChanged, chkStaticAC_3.CheckedChanged, chkStaticAC_4.CheckedChanged, chkStaticAC_5.CheckedChanged, chkStaticAC_6.CheckedChanged, chkSaveAll.CheckedChanged
         Call EnableControls()
     End Sub
 
@@ -544,7 +544,7 @@ Partial Public Class FS_Installer
         Call EnableControls()
     End Sub
 
-    Private Sub chkSL_Update_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkSL_Update_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkSL_Update.CheckedChanged
         ' Turning the update on also turns the backup on. Clearing the backup afterwards is
         ' questioned again in ConfirmInstall.
         chkSL_Backup.Checked = chkSL_Update.Checked

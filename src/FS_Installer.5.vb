@@ -3,7 +3,7 @@ Partial Public Class FS_Installer
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub btnInstall_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnInstall_Click(sender As System.Object, e As System.EventArgs) Handles btnInstall.Click
 
         Dim sMsg As String
         Dim bSL_Created, bRestore As Boolean

@@ -6,6 +6,81 @@ Partial Public Class FS_Installer
 
 #Region "Win Form Initialization"
 
+    ''' <summary>
+    ''' The settings config.dat may set, each under the field's own name.
+    ''' </summary>
+    Private Const CONFIG_SETTINGS As String = "AIRPORT VERSION RELEASE SERVER REPORT_TO ADDON_NAME KEYFILE TOPFOLDER " &
+        "HTAI_CESSNAS AI_DUP AIRCRAFT CUSTOM_LIGHTS bVanPlus bVicPlus bBCRoads bEVI STATIC_AC_0 STATIC_AC_1 STATIC_AC_2 " &
+        "STATIC_AC_3 STATIC_AC_4 STATIC_AC_5 STATIC_AC_6 SCENERY_1 SCENERY_2 SCENERY_3 SCENERY_4 SCENERY_5 SCENERY_6 " &
+        "SCENERY_7 SCENERY_8 CUSTOM_AI_1 CUSTOM_AI_2 CUSTOM_AI_3 CUSTOM_AI_4 CUSTOM_AI_5 CUSTOM_AI_6"
+
+    ''' <summary>
+    ''' Reads the add-on's definition from config.dat in the archive folder the installer runs in,
+    ''' one NAME=value line a setting, and names the option boxes after it. The layout waits for
+    ''' tmrStartUp, since it must run while the form is shown.
+    ''' </summary>
+    Private Sub Form_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim listConfig As New List(Of String)
+        Dim sName As String
+        Dim fiSetting As Reflection.FieldInfo
+
+        sFolder_Archive = CurDir() & "\"
+        ReadTextFile_List(sFolder_Archive & "config.dat", listConfig)
+        For Each sLine As String In listConfig
+            sName = sLine.Substring(0, (sLine & "=").IndexOf("=")).Trim
+            If (" " & CONFIG_SETTINGS & " ").Contains(" " & sName & " ") Then
+                fiSetting = GetType(FS_Installer).GetField(sName, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                fiSetting.SetValue(Me, Convert.ChangeType(GetStringValue(sLine), fiSetting.FieldType))
+            End If
+        Next
+        bCYYJ = AIRPORT.Equals("CYYJ")
+
+        Text = ADDON_NAME & " " & VERSION
+        tbSL_Name.Text = ADDON_NAME
+        chkOptionalScenery_1.Text = OptionName(SCENERY_1)
+        chkOptionalScenery_2.Text = OptionName(SCENERY_2)
+        chkOptionalScenery_3.Text = OptionName(SCENERY_3)
+        chkOptionalScenery_4.Text = OptionName(SCENERY_4)
+        chkOptionalScenery_5.Text = OptionName(SCENERY_5)
+        chkOptionalScenery_6.Text = OptionName(SCENERY_6)
+        chkOptionalScenery_7.Text = OptionName(SCENERY_7)
+        chkOptionalScenery_8.Text = OptionName(SCENERY_8)
+        chkStaticAC_1.Text = OptionName(STATIC_AC_1)
+        chkStaticAC_2.Text = OptionName(STATIC_AC_2)
+        chkStaticAC_3.Text = OptionName(STATIC_AC_3)
+        chkStaticAC_4.Text = OptionName(STATIC_AC_4)
+        chkStaticAC_5.Text = OptionName(STATIC_AC_5)
+        chkStaticAC_6.Text = OptionName(STATIC_AC_6)
+        chkCustomAI_1.Text = OptionName(CUSTOM_AI_1)
+        chkCustomAI_2.Text = OptionName(CUSTOM_AI_2)
+        chkCustomAI_3.Text = OptionName(CUSTOM_AI_3)
+        chkCustomAI_4.Text = OptionName(CUSTOM_AI_4)
+        chkCustomAI_5.Text = OptionName(CUSTOM_AI_5)
+        chkCustomAI_6.Text = OptionName(CUSTOM_AI_6)
+
+        AddHandler tmrStartUp.Tick, AddressOf tmrStartUp_Tick
+        tmrStartUp.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Lays out the shown form once, then passes through rbFS_Click while bStartup is still True, which
+    ''' runs its resets and clears bStartup.
+    ''' </summary>
+    Private Sub tmrStartUp_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+        tmrStartUp.Stop()
+        ConfigurePanel(True)
+        rbFS_Click(sender, e)
+    End Sub
+
+    ''' <summary>
+    ''' The name an option's box shows: its first "|" field, without a leading "&lt;...&gt;" version tag.
+    ''' </summary>
+    Private Function OptionName(ByVal sOption As String) As String
+        sOption = Split(sOption, "|")(0).Trim
+        If sOption.StartsWith("<") Then sOption = sOption.Substring(sOption.IndexOf(">") + 1).Trim
+        Return sOption
+    End Function
+
     Private Sub InstallFilesInFolder(sFolder As String, bInstall As Boolean, bEnable As Boolean, bSearchAllSubs As Boolean)
 
         Dim sFolder_temp As String
