@@ -614,8 +614,9 @@ Partial Public Class FS_Installer
 
     Private Function PathToKeyFileFolder(sPath As String, sKeyFile As String, sTopFolder As String) As String
         ' return the path up to the "top" folder holding the key file, or "" if not found
-        ' search is case-independant
+        ' search is case-independant; a listed path's "/" is read as "\"
 
+        sPath = sPath.Replace("/", "\")
         Dim nX As Integer = sPath.LastIndexOf("\" & sTopFolder & "\scenery\" & sKeyFile, System.StringComparison.OrdinalIgnoreCase)
 
         If nX >= 0 Then

@@ -533,6 +533,7 @@ Partial Public Class FS_Installer
 
       ' The folder dialog opens only for the button; other senders just revalidate the typed path.
       If sender Is btnPath_FS Then ChooseFolder(tbPath_FS, tbPath_FS.Text, False)
+      sPath_FS = tbPath_FS.Text
 
       If rbFS9.Checked Then
          sAppVer = VER_FS9

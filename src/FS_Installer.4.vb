@@ -43,7 +43,8 @@ Partial Public Class FS_Installer
                 End If
             End If
 
-            sAI = sAI.Trim
+            ' the set's name, its first "|" field, as its box shows it
+            sAI = Split(sAI, "|")(0).Trim
 
             For Each sAI_s In sHTAICessnas_Array
                 If sAI_s.Trim.Equals(sAI, StringComparison.OrdinalIgnoreCase) Then
@@ -365,7 +366,7 @@ Partial Public Class FS_Installer
 
         If Me.FolderExists(sAddOnFolder, False) Then
             For Each sFolder In My.Computer.FileSystem.GetDirectories(sAddOnFolder, FileIO.SearchOption.SearchTopLevelOnly)
-                If sFolder.StartsWith(sAddOnFolder & "\" & sAppName, StringComparison.OrdinalIgnoreCase) Then
+                If Path.GetFileName(sFolder).StartsWith(sAppName, StringComparison.OrdinalIgnoreCase) Then
                     Return True
                 End If
             Next
@@ -554,8 +555,8 @@ Partial Public Class FS_Installer
 
     ''' <summary>
     ''' Tests write access by creating a folder, copying the user manual into it and deleting both.
-    ''' Nothing is caught, so a failure reaches the caller as an exception. If sFolder_Install does
-    ''' not exist, nothing is tested.
+    ''' Nothing is caught, so a failure reaches btnInstall_Click's handlers as an exception. If
+    ''' sFolder_Install does not exist, nothing is tested.
     ''' </summary>
     Private Sub CheckPrivileges()
         Dim sTmpFolder As String
@@ -597,27 +598,27 @@ Partial Public Class FS_Installer
             For Each sAI_DUP_s In sAI_DUP_Array
                 iCount = 0
 
-                If chkCustomAI_1.Text.StartsWith(AI_DUP, StringComparison.OrdinalIgnoreCase) And chkCustomAI_1.Checked And chkCustomAI_1.Enabled Then
+                If chkCustomAI_1.Text.StartsWith(sAI_DUP_s, StringComparison.OrdinalIgnoreCase) And chkCustomAI_1.Checked And chkCustomAI_1.Enabled Then
                     iCount = iCount + 1
                 End If
 
-                If chkCustomAI_2.Text.StartsWith(AI_DUP, StringComparison.OrdinalIgnoreCase) And chkCustomAI_2.Checked And chkCustomAI_2.Enabled Then
+                If chkCustomAI_2.Text.StartsWith(sAI_DUP_s, StringComparison.OrdinalIgnoreCase) And chkCustomAI_2.Checked And chkCustomAI_2.Enabled Then
                     iCount = iCount + 1
                 End If
 
-                If chkCustomAI_3.Text.StartsWith(AI_DUP, StringComparison.OrdinalIgnoreCase) And chkCustomAI_3.Checked And chkCustomAI_3.Enabled Then
+                If chkCustomAI_3.Text.StartsWith(sAI_DUP_s, StringComparison.OrdinalIgnoreCase) And chkCustomAI_3.Checked And chkCustomAI_3.Enabled Then
                     iCount = iCount + 1
                 End If
 
-                If chkCustomAI_4.Text.StartsWith(AI_DUP, StringComparison.OrdinalIgnoreCase) And chkCustomAI_4.Checked And chkCustomAI_4.Enabled Then
+                If chkCustomAI_4.Text.StartsWith(sAI_DUP_s, StringComparison.OrdinalIgnoreCase) And chkCustomAI_4.Checked And chkCustomAI_4.Enabled Then
                     iCount = iCount + 1
                 End If
 
-                If chkCustomAI_5.Text.StartsWith(AI_DUP, StringComparison.OrdinalIgnoreCase) And chkCustomAI_5.Checked And chkCustomAI_5.Enabled Then
+                If chkCustomAI_5.Text.StartsWith(sAI_DUP_s, StringComparison.OrdinalIgnoreCase) And chkCustomAI_5.Checked And chkCustomAI_5.Enabled Then
                     iCount = iCount + 1
                 End If
 
-                If chkCustomAI_6.Text.StartsWith(AI_DUP, StringComparison.OrdinalIgnoreCase) And chkCustomAI_6.Checked And chkCustomAI_6.Enabled Then
+                If chkCustomAI_6.Text.StartsWith(sAI_DUP_s, StringComparison.OrdinalIgnoreCase) And chkCustomAI_6.Checked And chkCustomAI_6.Enabled Then
                     iCount = iCount + 1
                 End If
 

@@ -51,6 +51,8 @@ Partial Public Class FS_Installer
             ' For an FS path "C:\FS" this gives "C:\FS\Scenery\World\scenery".
             sFolder_SWS = sFolder_FS & "\" & "Scenery" & "\World" & "\scenery"
 
+            CheckPrivileges()
+
             If ConfirmInstall() Then
 
                 ' pbMax sets the bar length; each install step below advances it with
@@ -446,8 +448,8 @@ Partial Public Class FS_Installer
                                 ' scenery or compatibility folders are changed.
                                 For Each sFile As String In My.Computer.FileSystem.GetFiles(sFolder_Install,
                                     FileIO.SearchOption.SearchAllSubDirectories, sItem.Substring(0, iPos) & "_*.bgl")
-                                    If sFile.StartsWith(sFolder_Main_Scenery, StringComparison.OrdinalIgnoreCase) OrElse
-                                        sFile.StartsWith(sFolder_Compatibility, StringComparison.OrdinalIgnoreCase) Then
+                                    If sFile.Replace("/", "\").StartsWith(sFolder_Main_Scenery.Replace("/", "\"), StringComparison.OrdinalIgnoreCase) OrElse
+                                        sFile.Replace("/", "\").StartsWith(sFolder_Compatibility.Replace("/", "\"), StringComparison.OrdinalIgnoreCase) Then
                                         EnableDisable(sFile, bSaveFiles, bChecked)
                                     End If
                                 Next

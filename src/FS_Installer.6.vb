@@ -139,7 +139,7 @@ Partial Public Class FS_Installer
                 ' This catches seasonal or variant folders such as "Texture.Winter", which are
                 ' copied as whole folders under their own name, and skips a plain "texture"
                 ' folder.
-                If ((sPath.ToUpper.IndexOf("\TEXTURE") > 0 And (Not sPath.EndsWith("texture", StringComparison.OrdinalIgnoreCase)))) Then
+                If ((sPath.Replace("/", "\").ToUpper.IndexOf("\TEXTURE") > 0 And (Not sPath.EndsWith("texture", StringComparison.OrdinalIgnoreCase)))) Then
                     CopyFolder(sPath, sFolder_Main_Texture & "\" & Path.GetFileName(sPath), False)
                 End If
             Next
@@ -260,7 +260,7 @@ Partial Public Class FS_Installer
                 For Each sFile_new In My.Computer.FileSystem.GetFiles(sFolder_AI, FileIO.SearchOption.SearchAllSubDirectories, "Traffic*")
                     If (Path.GetFileName(sFile_new).IndexOf("_" & sVer_Install) > 0) Then
                         CopyFileToFolder(sFile_new, sFolder_Main_Scenery, (Not bEnable))
-                        sFile_old = sFolder_Main_Scenery & "\" & sFolder_Airport
+                        sFile_old = sFolder_Main_Scenery & "\" & GetLastPathElement(sFile_new)
                         If (bEnable) Then
                             If (FileExists(sFile_old & ".xxx", False)) Then ReEnableFile(sFile_old)
                         Else
@@ -300,11 +300,8 @@ Partial Public Class FS_Installer
                                             ' already holds that file.
                                             sFile_old = sFile_new.Substring(0, sFile_new.Length - 8) & ".bmp"
                                             For Each sFolder_Texture In My.Computer.FileSystem.GetDirectories(sPath_Main, FileIO.SearchOption.SearchTopLevelOnly)
-                                                ' The leading "\" turns the index of the last
-                                                ' backslash into the start of the folder name.
-                                                ' "C:\A\Texture.1" gives "Texture.1", and a name
-                                                ' without a backslash is kept whole.
-                                                If (sFolder_Texture.Substring(("\" & sFolder_Texture).LastIndexOf("\")).StartsWith("Texture", StringComparison.OrdinalIgnoreCase)) Then
+                                                ' "C:\A\Texture.1" gives "Texture.1".
+                                                If (GetLastPathElement(sFolder_Texture).StartsWith("Texture", StringComparison.OrdinalIgnoreCase)) Then
                                                     If (FileExists(sFolder_Texture & "\" & sFile_old, False)) Then
                                                         CopyFileToFolder(sFile_Prop, sFolder_Texture, False)
                                                         RenameFile(sFolder_Texture, GetLastPathElement(sFile_Prop), sFile_old)
@@ -726,8 +723,8 @@ Partial Public Class FS_Installer
     Friend Function GetLastPathElement(ByRef sPath As String) As String
         Dim i As Integer
 
-        i = sPath.LastIndexOf("\")
-        ' With no backslash, the text after a drive colon is returned, so "C:file" gives "file".
+        i = sPath.LastIndexOfAny({"\"c, "/"c})
+        ' With no separator, the text after a drive colon is returned, so "C:file" gives "file".
         ' With neither, the whole string is returned.
         If (i < 0) Then i = sPath.IndexOf(":")
 

@@ -321,9 +321,9 @@ Partial Public Class FS_Installer
         If sPath.EndsWith(".xxx", StringComparison.OrdinalIgnoreCase) = False _
         AndAlso My.Computer.FileSystem.FileExists(sPath) Then
             DeleteFile(sPath & ".xxx")
-            ' RenameFile takes a bare name, hence the part after the last "\". Any existing .xxx
-            ' copy is deleted first so the rename does not fail.
-            My.Computer.FileSystem.RenameFile(sPath, sPath.Substring(sPath.LastIndexOf("\") + 1) & ".xxx")
+            ' RenameFile takes a bare name, hence the last path element. Any existing .xxx copy is
+            ' deleted first so the rename does not fail.
+            My.Computer.FileSystem.RenameFile(sPath, GetLastPathElement(sPath) & ".xxx")
         End If
 
     End Sub
@@ -334,7 +334,7 @@ Partial Public Class FS_Installer
         ' Either the plain or the .xxx name may be passed. Nothing is renamed if an enabled file
         ' already exists, so it is never overwritten.
         If Not My.Computer.FileSystem.FileExists(sPath) And My.Computer.FileSystem.FileExists(sPath & ".xxx") Then _
-            My.Computer.FileSystem.RenameFile(sPath & ".xxx", sPath.Substring(sPath.LastIndexOf("\") + 1))
+            My.Computer.FileSystem.RenameFile(sPath & ".xxx", GetLastPathElement(sPath))
 
     End Sub
 
@@ -404,9 +404,9 @@ Partial Public Class FS_Installer
 
         Dim i As Integer
 
-        ' "C:\a\b.txt" gives "C:\a", and "C:b.txt" gives "C". A path with neither "\" nor ":"
-        ' gives "".
-        i = sPath.LastIndexOf("\")
+        ' "C:\a\b.txt" gives "C:\a", and "C:b.txt" gives "C". A path with neither a separator nor
+        ' ":" gives "".
+        i = sPath.LastIndexOfAny({"\"c, "/"c})
         If i < 0 Then i = sPath.IndexOf(":")
         If i >= 0 Then
             Return sPath.Substring(0, i)

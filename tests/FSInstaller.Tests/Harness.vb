@@ -74,6 +74,11 @@ Public Class Harness
         GetType(Control).GetMethod("OnLeave", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tb, {EventArgs.Empty})
     End Sub
 
+    ''' <summary>Clicks a check box, as a user does: it toggles and raises Click.</summary>
+    Public Shared Sub Click(chk As CheckBox)
+        GetType(CheckBox).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(chk, {EventArgs.Empty})
+    End Sub
+
     ''' <summary>Prompts that contain the text.</summary>
     Public Function PromptsWith(sText As String) As List(Of String)
         Return Prompts.Where(Function(p) p.Contains(sText)).ToList()

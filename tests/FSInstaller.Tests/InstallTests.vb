@@ -1,0 +1,92 @@
+Public Class InstallTests
+
+    ''' <summary>Picks FSX and New, ticks the first AI set, and installs, declining mipmap removal.</summary>
+    Friend Shared Function NewFsxInstall(h As Harness) As String
+        Dim f = h.Open()
+        f.rbFSX.PerformClick()
+        f.rbNew.PerformClick()
+        Harness.Click(f.chkCustomAI_1)
+        h.Answer(DialogResult.Yes, DialogResult.No)
+        f.btnInstall.PerformClick()
+        Return Path.Combine(h.Sim, "FSX", "Addon Scenery", "CZZZ Lakeview")
+    End Function
+
+    <Fact>
+    Public Sub NewInstall_LandsFilesAndOneLibraryEntry()
+        Using h As New Harness()
+            Dim sInstall = NewFsxInstall(h)
+            Assert.Equal(2, h.Prompts.Count)
+            For Each sFile In {"CZZZ Lakeview/scenery/AFX_CZZZ.bgl", "CZZZ Lakeview/texture/CZZZ_Ground.dds",
+                               "CZZZ Lakeview/scenery/CZZZ_Shoreline_Default.bgl", "Compatibility Files/UT/scenery/CZZZ_Shoreline_UT.bgl",
+                               "CZZZ Lakeview/scenery/Traffic_CZZZ_Floatplanes_FSX.bgl", "CZZZ Lakeview/scenery/Vehicles_CZZZ.bgl",
+                               "CZZZ Lakeview/scenery/Marina_CZZZ.bgl", "CZZZ Lakeview/texture/Marina_Docks.bmp",
+                               "EULA.txt", "halo.bmp", "KillMipmaps.exe", "config.dat", "CZZZ Lakeview User Manual.pdf",
+                               "../../Effects/fx_CZZZ_beacon.fx", "../../Effects/fx_CZZZ_windsock.fx",
+                               "../../Scenery/World/scenery/ElevAdjust_CZZZ_FSX.bgl"}
+                Assert.True(File.Exists(Path.Combine(sInstall, sFile)), sFile)
+            Next
+            Dim sLibrary = File.ReadAllText(Path.Combine(h.Sim, "AppData", "Roaming", "Microsoft", "FSX", "scenery.cfg"))
+            Assert.Contains(vbCrLf & "[Area.003]" & vbCrLf & "Title=CZZZ Lakeview" & vbCrLf & "Local=Addon Scenery\CZZZ Lakeview\CZZZ Lakeview" & vbCrLf & "Active=TRUE" & vbCrLf & "Required=FALSE" & vbCrLf & "Layer=3" & vbCrLf, sLibrary)
+            Assert.True(File.Exists(Path.Combine(h.Sim, "AppData", "Roaming", "Microsoft", "FSX", "scenery.cfg.bak")))
+            ' the unticked AI set's traffic file is copied disabled
+            Assert.True(File.Exists(Path.Combine(sInstall, "CZZZ Lakeview/scenery/Traffic_CZZZ_Floatplanes_Summer_FSX.bgl.xxx")))
+            Assert.False(File.Exists(Path.Combine(sInstall, "CZZZ Lakeview/scenery/Traffic_CZZZ_Floatplanes_Summer_FSX.bgl")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Update_FindsTheInstallAndKeepsOneLibraryEntry()
+        Using h As New Harness()
+            Dim sScenery = Path.Combine(NewFsxInstall(h), "CZZZ Lakeview", "scenery")
+            Dim f = h.Form
+            f.rbUpdate.PerformClick()
+            Assert.EndsWith("FSX\Addon Scenery\CZZZ Lakeview", f.tbPath_Install.Text)
+            Harness.Click(f.chkOptionalScenery_3)
+            Harness.Click(f.chkSaveAll)
+            h.Answer(DialogResult.Yes, DialogResult.No)
+            f.btnInstall.PerformClick()
+            Assert.Equal(4, h.Prompts.Count)
+            Assert.True(File.Exists(Path.Combine(sScenery, "Trees_CZZZ.bgl.xxx")))
+            Assert.False(File.Exists(Path.Combine(sScenery, "Trees_CZZZ.bgl")))
+            Assert.True(File.Exists(Path.Combine(sScenery, "AFX_CZZZ.bgl")))
+            Dim sLibrary = File.ReadAllText(Path.Combine(h.Sim, "AppData", "Roaming", "Microsoft", "FSX", "scenery.cfg"))
+            Assert.Single(Split(sLibrary, "Local=Addon Scenery\CZZZ Lakeview\CZZZ Lakeview").Skip(1))
+            Assert.False(Directory.Exists(Path.Combine(sScenery, "..", "..", "CZZZInstall_bak")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Update_FailingPartWay_RestoresThePreviousCopy()
+        Using h As New Harness()
+            Dim sScenery = Path.Combine(NewFsxInstall(h), "CZZZ Lakeview", "scenery")
+            File.WriteAllText(Path.Combine(sScenery, "Old_CZZZ.bgl"), "from the earlier install")
+            ' a file stands where the installer looks for an AI set's folder
+            Directory.Delete(Path.Combine(h.Archive, "AI", "Club Cessnas"), True)
+            File.WriteAllText(Path.Combine(h.Archive, "AI", "Club Cessnas"), "not a folder")
+            Dim f = h.Form
+            f.rbUpdate.PerformClick()
+            h.Answer(DialogResult.Yes)
+            f.btnInstall.PerformClick()
+            Assert.StartsWith("Unable to access """, h.Prompts.Last())
+            Assert.EndsWith("The previous version of CZZZ has been restored.", h.Prompts.Last())
+            Assert.True(File.Exists(Path.Combine(sScenery, "Old_CZZZ.bgl")))
+            Assert.True(File.Exists(Path.Combine(sScenery, "Traffic_CZZZ_Floatplanes_FSX.bgl")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DuplicateAISets_Warn_AndNoInstallsNothing()
+        Using h As New Harness()
+            Dim f = h.Open()
+            f.rbFSX.PerformClick()
+            f.rbNew.PerformClick()
+            Harness.Click(f.chkCustomAI_1)
+            Harness.Click(f.chkCustomAI_2)
+            h.Answer(DialogResult.No)
+            f.btnInstall.PerformClick()
+            Assert.Single(h.PromptsWith("two or more sets of AI that essentially duplicate each other (variations of ""Floatplanes"")"))
+            Assert.Empty(Directory.GetFiles(f.tbPath_Install.Text, "*", SearchOption.AllDirectories))
+        End Using
+    End Sub
+
+End Class
