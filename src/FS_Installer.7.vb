@@ -512,11 +512,11 @@ Partial Public Class FS_Installer
         Do
             Select Case j
                 Case 0
-                    GetCfgFilePath = Application.UserAppDataPath.ToUpper
+                    GetCfgFilePath = Application.UserAppDataPath
                 Case 1
                     GetCfgFilePath = Application.CommonAppDataPath
                 Case 2
-                    GetCfgFilePath = Application.LocalUserAppDataPath.ToUpper
+                    GetCfgFilePath = Application.LocalUserAppDataPath
                 ' Case 4 is the only exit when no location has the file, and it returns "".
                 Case 4
                     GetCfgFilePath = ""

@@ -5,7 +5,9 @@
 Module KillMipmaps
 
     Sub Main()
-        Dim sFolder As String = AppDomain.CurrentDomain.BaseDirectory
+        ' the installer starts it by a path joined with "\", which Mono's own base folder does not split
+        Dim sExe As String = Reflection.Assembly.GetEntryAssembly().Location
+        Dim sFolder As String = sExe.Substring(0, sExe.LastIndexOfAny({"\"c, "/"c}))
         Dim listTextures As New List(Of String)
 
         listTextures.AddRange(IO.Directory.GetFiles(sFolder, "*.bmp", IO.SearchOption.AllDirectories))

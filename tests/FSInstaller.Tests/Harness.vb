@@ -44,6 +44,14 @@ Public Class Harness
         Return Form
     End Function
 
+    ''' <summary>Shows the installer, picks FSX (found through the registry) and chooses New.</summary>
+    Public Function OpenNewFsx() As FS_Installer.FS_Installer
+        Open()
+        Form.rbFSX.PerformClick()
+        Form.rbNew.PerformClick()
+        Return Form
+    End Function
+
     ''' <summary>Queues the answers for the next prompts; a prompt with none left gets OK.</summary>
     Public Sub Answer(ParamArray results As DialogResult())
         For Each r In results

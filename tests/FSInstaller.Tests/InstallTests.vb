@@ -1,12 +1,10 @@
 Public Class InstallTests
 
-    ''' <summary>Picks FSX and New, ticks the first AI set, and installs, declining mipmap removal.</summary>
-    Friend Shared Function NewFsxInstall(h As Harness) As String
-        Dim f = h.Open()
-        f.rbFSX.PerformClick()
-        f.rbNew.PerformClick()
+    ''' <summary>Picks FSX and New, ticks the first AI set, and installs, answering the mipmap question.</summary>
+    Friend Shared Function NewFsxInstall(h As Harness, Optional removeMipmaps As DialogResult = DialogResult.No) As String
+        Dim f = h.OpenNewFsx()
         Harness.Click(f.chkCustomAI_1)
-        h.Answer(DialogResult.Yes, DialogResult.No)
+        h.Answer(DialogResult.Yes, removeMipmaps)
         f.btnInstall.PerformClick()
         Return Path.Combine(h.Sim, "FSX", "Addon Scenery", "CZZZ Lakeview")
     End Function
@@ -77,9 +75,7 @@ Public Class InstallTests
     <Fact>
     Public Sub DuplicateAISets_Warn_AndNoInstallsNothing()
         Using h As New Harness()
-            Dim f = h.Open()
-            f.rbFSX.PerformClick()
-            f.rbNew.PerformClick()
+            Dim f = h.OpenNewFsx()
             Harness.Click(f.chkCustomAI_1)
             Harness.Click(f.chkCustomAI_2)
             h.Answer(DialogResult.No)
