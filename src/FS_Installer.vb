@@ -443,10 +443,10 @@ Partial Public Class FS_Installer
         '
         'gbFlightSim
         '
-        Me.gbFlightSim.Controls.Add(Me.rbFS9)
-        Me.gbFlightSim.Controls.Add(Me.rbFSX)
-        Me.gbFlightSim.Controls.Add(Me.rbPv1)
         Me.gbFlightSim.Controls.Add(Me.rbPv2)
+        Me.gbFlightSim.Controls.Add(Me.rbPv1)
+        Me.gbFlightSim.Controls.Add(Me.rbFSX)
+        Me.gbFlightSim.Controls.Add(Me.rbFS9)
         Me.gbFlightSim.Location = New System.Drawing.Point(130, 30)
         Me.gbFlightSim.Name = "gbFlightSim"
         Me.gbFlightSim.Size = New System.Drawing.Size(400, 44)
