@@ -15,6 +15,8 @@ Public Class Harness
     Public ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "fsi_" & Guid.NewGuid().ToString("N"))
     Public ReadOnly Archive As String = Path.Combine(Root, "archive")
     Public ReadOnly Sim As String = Path.Combine(Root, "sim")
+    ''' <summary>The FSX profile folder, with scenery.cfg and FSX.cfg.</summary>
+    Public ReadOnly FsxProfile As String = Path.Combine(Sim, "AppData", "Roaming", "Microsoft", "FSX")
     Public ReadOnly Prompts As New List(Of String)
     Public ReadOnly Answers As New Queue(Of DialogResult)
     Public Form As FS_Installer.FS_Installer

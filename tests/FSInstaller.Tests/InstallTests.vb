@@ -23,9 +23,9 @@ Public Class InstallTests
                                "../../Scenery/World/scenery/ElevAdjust_CZZZ_FSX.bgl"}
                 Assert.True(File.Exists(Path.Combine(sInstall, sFile)), sFile)
             Next
-            Dim sLibrary = File.ReadAllText(Path.Combine(h.Sim, "AppData", "Roaming", "Microsoft", "FSX", "scenery.cfg"))
+            Dim sLibrary = File.ReadAllText(Path.Combine(h.FsxProfile, "scenery.cfg"))
             Assert.Contains(vbCrLf & "[Area.003]" & vbCrLf & "Title=CZZZ Lakeview" & vbCrLf & "Local=Addon Scenery\CZZZ Lakeview\CZZZ Lakeview" & vbCrLf & "Active=TRUE" & vbCrLf & "Required=FALSE" & vbCrLf & "Layer=3" & vbCrLf, sLibrary)
-            Assert.True(File.Exists(Path.Combine(h.Sim, "AppData", "Roaming", "Microsoft", "FSX", "scenery.cfg.bak")))
+            Assert.True(File.Exists(Path.Combine(h.FsxProfile, "scenery.cfg.bak")))
             ' the unticked AI set's traffic file is copied disabled
             Assert.True(File.Exists(Path.Combine(sInstall, "CZZZ Lakeview/scenery/Traffic_CZZZ_Floatplanes_Summer_FSX.bgl.xxx")))
             Assert.False(File.Exists(Path.Combine(sInstall, "CZZZ Lakeview/scenery/Traffic_CZZZ_Floatplanes_Summer_FSX.bgl")))
@@ -47,7 +47,7 @@ Public Class InstallTests
             Assert.True(File.Exists(Path.Combine(sScenery, "Trees_CZZZ.bgl.xxx")))
             Assert.False(File.Exists(Path.Combine(sScenery, "Trees_CZZZ.bgl")))
             Assert.True(File.Exists(Path.Combine(sScenery, "AFX_CZZZ.bgl")))
-            Dim sLibrary = File.ReadAllText(Path.Combine(h.Sim, "AppData", "Roaming", "Microsoft", "FSX", "scenery.cfg"))
+            Dim sLibrary = File.ReadAllText(Path.Combine(h.FsxProfile, "scenery.cfg"))
             Assert.Single(Split(sLibrary, "Local=Addon Scenery\CZZZ Lakeview\CZZZ Lakeview").Skip(1))
             Assert.False(Directory.Exists(Path.Combine(sScenery, "..", "..", "CZZZInstall_bak")))
         End Using

@@ -12,7 +12,7 @@ Public Class RuleTests
             Dim f = h.Open()
             f.rbFSX.PerformClick()
             Dim sFSX = Path.Combine(h.Sim, "FSX")
-            Dim sLibrary = Path.Combine(h.Sim, "AppData", "Roaming", "Microsoft", "FSX", "scenery.cfg")
+            Dim sLibrary = Path.Combine(h.FsxProfile, "scenery.cfg")
             File.WriteAllText(sLibrary, String.Join(vbCrLf, {"[General]", "Title=FSX World Scenery", "",
                 "[Area.001]", "Title=Default Terrain", "Local=Scenery\World", "Layer=1", "",
                 "[Area.010]", "Title=Lake", "Local=Addon Scenery\Lake\Main", "Layer=12", "",
@@ -98,7 +98,7 @@ Public Class RuleTests
     <Fact>
     Public Sub GetAircraftTopFolders_ReadsTheMainSimObjectPaths()
         Using h As New Harness(False)
-            File.AppendAllText(Path.Combine(h.Sim, "AppData", "Roaming", "Microsoft", "FSX", "FSX.cfg"),
+            File.AppendAllText(Path.Combine(h.FsxProfile, "FSX.cfg"),
                                "SimObjectPaths.2=/opt/Fleet" & vbCrLf & "[Other]" & vbCrLf & "SimObjectPaths.3=Ignored" & vbCrLf)
             Dim f = h.Open()
             f.rbFSX.PerformClick()
