@@ -127,7 +127,7 @@ Partial Public Class FS_Installer
                                 DeleteCYYJFromVicPlus(sFolder_Main_Scenery, sPath_Installed_VicPlus_V7)
                                 ' Runs after the deletions so that wide patterns such as obj_*.bgl
                                 ' do not remove the update files just copied.
-                                CopyFiles("Other\FSX\VicPlus FSX Updates\scenery", sFolder_Main_Scenery, "", False)
+                                CopyFiles(sFolder_Archive & "Other\FSX\VicPlus FSX Updates\scenery", sFolder_Main_Scenery, "", False)
                                 MsgBox("CYYJ deleted from Victoria+ FSX")
                             End If
                         End If
@@ -465,7 +465,7 @@ Partial Public Class FS_Installer
                                 If FileExists(sFolder_Unique & "\" & sItem, False) Then
                                     bSuccess = UnzipFile(sFolder_Unique & "\" & sItem, "Unzip", True) > 0
                                 ElseIf FileExists(sFolder_Archive & "\" & sItem, False) Then
-                                    bSuccess = UnzipFile(sItem, "Unzip", True) > 0
+                                    bSuccess = UnzipFile(sFolder_Archive & "\" & sItem, "Unzip", True) > 0
                                 Else
                                     bSuccess = False
                                 End If

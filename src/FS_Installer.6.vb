@@ -96,6 +96,7 @@ Partial Public Class FS_Installer
         End If
 
         If (bInstall) Then
+            sFolder = Path.GetFullPath(sFolder)
             ' A "PV2" folder beside sFolder replaces it when Pv2 is selected.
             sFolder_temp = Path.GetDirectoryName(sFolder) & "\PV2"
             If (rbPv2.Checked And FolderExists(sFolder_temp, False)) Then sFolder = sFolder_temp

@@ -12,12 +12,19 @@ Public Class InstallTests
     <Fact>
     Public Sub NewInstall_LandsFilesAndOneLibraryEntry()
         Using h As New Harness()
+            ' a static aircraft that keeps its .bgl in a scenery subfolder
+            Directory.CreateDirectory(Path.Combine(h.Archive, "Static Aircraft (SAMM)", "Gliders", "scenery"))
+            File.WriteAllText(Path.Combine(h.Archive, "Static Aircraft (SAMM)", "Gliders", "scenery", "Gliders_CZZZ.bgl"), "")
+            File.AppendAllText(Path.Combine(h.Archive, "config.dat"), "STATIC_AC_2=Gliders|Gliders" & vbLf)
             Dim sInstall = NewFsxInstall(h)
             Assert.Equal(2, h.Prompts.Count)
             For Each sFile In {"CZZZ Lakeview/scenery/AFX_CZZZ.bgl", "CZZZ Lakeview/texture/CZZZ_Ground.dds",
                                "CZZZ Lakeview/scenery/CZZZ_Shoreline_Default.bgl", "Compatibility Files/UT/scenery/CZZZ_Shoreline_UT.bgl",
                                "CZZZ Lakeview/scenery/Traffic_CZZZ_Floatplanes_FSX.bgl", "CZZZ Lakeview/scenery/Vehicles_CZZZ.bgl",
                                "CZZZ Lakeview/scenery/Marina_CZZZ.bgl", "CZZZ Lakeview/texture/Marina_Docks.bmp",
+                               "CZZZ Lakeview/scenery/Boathouse_CZZZ.bgl", "CZZZ Lakeview/texture/Boathouse.bmp",
+                               "CZZZ Lakeview/scenery/Pier_CZZZ.bgl", "CZZZ Lakeview/texture/Pier_Planks.bmp",
+                               "CZZZ Lakeview/scenery/Gliders_CZZZ.bgl",
                                "EULA.txt", "halo.bmp", "KillMipmaps.exe", "config.dat", "CZZZ Lakeview User Manual.pdf",
                                "../../Effects/fx_CZZZ_beacon.fx", "../../Effects/fx_CZZZ_windsock.fx",
                                "../../Scenery/World/scenery/ElevAdjust_CZZZ_FSX.bgl"}
@@ -29,6 +36,32 @@ Public Class InstallTests
             ' the unticked AI set's traffic file is copied disabled
             Assert.True(File.Exists(Path.Combine(sInstall, "CZZZ Lakeview/scenery/Traffic_CZZZ_Floatplanes_Summer_FSX.bgl.xxx")))
             Assert.False(File.Exists(Path.Combine(sInstall, "CZZZ Lakeview/scenery/Traffic_CZZZ_Floatplanes_Summer_FSX.bgl")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CYYJOverVictoriaPlus_YesDeletesItsCopyThere_AndCopiesTheUpdates()
+        Const VICPLUS_KEY As String = "HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Uninstall\VicPlusFSX_is1"
+        Using h As New Harness()
+            Dim sVicPlus = Path.Combine(h.Sim, "VicPlus", "FSAddon", "VictoriaPlus", "VicPlus Higher Priority", "scenery")
+            Directory.CreateDirectory(sVicPlus)
+            For Each sFile In {"CVX_CYYJ_Flatten.bgl", "ADE_CYYJ_Taxiways.bgl", "Victoria_Harbour.bgl"}
+                File.WriteAllText(Path.Combine(sVicPlus, sFile), "Vic+")
+            Next
+            Dim sUpdates = Path.Combine(h.Archive, "Other", "FSX", "VicPlus FSX Updates", "scenery")
+            Directory.CreateDirectory(sUpdates)
+            File.WriteAllText(Path.Combine(sUpdates, "obj_CYYJ_Update.bgl"), "update")
+            File.AppendAllText(Path.Combine(h.Archive, "config.dat"), "AIRPORT=CYYJ" & vbLf)
+            Microsoft.Win32.Registry.SetValue(VICPLUS_KEY, "InstallLocation", Path.Combine(h.Sim, "VicPlus") & "/")
+            Try
+                Dim f = h.OpenNewFsx()
+                h.Answer(DialogResult.Yes, DialogResult.Yes, DialogResult.OK, DialogResult.No)
+                f.btnInstall.PerformClick()
+                Assert.Single(h.PromptsWith("Would you like that version of CYYJ deleted from Vic+?"))
+                Assert.Equal({"Victoria_Harbour.bgl", "obj_CYYJ_Update.bgl"}, Directory.GetFiles(sVicPlus).Select(Function(s) Path.GetFileName(s)).OrderBy(Function(s) s, StringComparer.Ordinal))
+            Finally
+                Microsoft.Win32.Registry.LocalMachine.DeleteSubKey(VICPLUS_KEY.Substring(VICPLUS_KEY.IndexOf("\") + 1))
+            End Try
         End Using
     End Sub
 
