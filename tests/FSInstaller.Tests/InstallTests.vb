@@ -40,6 +40,49 @@ Public Class InstallTests
     End Sub
 
     <Fact>
+    Public Sub NewInstallForP3Dv2_TakesItsStockLightsAndPV2Files()
+        Using h As New Harness()
+            ' an optional item given with a path, with a PV2 folder beside it
+            Dim sDock = Path.Combine(h.Archive, "Optional Scenery", "Dock")
+            Directory.CreateDirectory(Path.Combine(sDock, "FSX"))
+            Directory.CreateDirectory(Path.Combine(sDock, "PV2"))
+            File.WriteAllText(Path.Combine(sDock, "FSX", "Dock_Planks.bgl"), "")
+            File.WriteAllText(Path.Combine(sDock, "PV2", "Dock_Lit.bgl"), "")
+            File.AppendAllText(Path.Combine(h.Archive, "config.dat"), "SCENERY_7=Dock|Optional Scenery\Dock\FSX" & vbLf)
+            Dim f = h.Open()
+            f.rbPv2.PerformClick()
+            Dim sP3D = Path.Combine(h.Sim, "P3Dv2")
+            Assert.Equal(sP3D, f.tbPath_FS.Text)
+            f.rbNew.PerformClick()
+            Assert.True(f.rbLights_Stock.Checked)
+            h.Answer(DialogResult.Yes, DialogResult.No)
+            f.btnInstall.PerformClick()
+            Dim sScenery = Path.Combine(sP3D, "Addon Scenery", "CZZZ Lakeview", "CZZZ Lakeview", "scenery")
+            For Each sFile In {"ADE_CZZZ_Custom_Lights.bgl.xxx", "ADE_CZZZ_Stock_Lights.bgl", "Dock_Lit.bgl"}
+                Assert.True(File.Exists(Path.Combine(sScenery, sFile)), sFile)
+            Next
+            Assert.False(File.Exists(Path.Combine(sScenery, "Dock_Planks.bgl")))
+            Assert.Contains("PV2", File.ReadAllText(Path.Combine(sScenery, "AFX_CZZZ.bgl")))
+            Assert.Contains("PV2", File.ReadAllText(Path.Combine(sP3D, "Effects", "fx_CZZZ_beacon.fx")))
+            Dim sLibrary = File.ReadAllText(Path.Combine(h.Sim, "AppData", "Roaming", "Lockheed Martin", "Prepar3d v2", "scenery.cfg"))
+            Assert.Single(Split(sLibrary, "Local=Addon Scenery\CZZZ Lakeview\CZZZ Lakeview").Skip(1))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewInstallForP3Dv1_AddsItsLibraryEntry()
+        Using h As New Harness()
+            Dim f = h.Open()
+            f.rbPv1.PerformClick()
+            f.rbNew.PerformClick()
+            Assert.Equal(Path.Combine(h.Sim, "P3Dv1") & "\Addon Scenery\CZZZ Lakeview", f.tbPath_Install.Text)
+            h.Answer(DialogResult.Yes, DialogResult.No)
+            f.btnInstall.PerformClick()
+            Assert.Contains("Local=Addon Scenery\CZZZ Lakeview\CZZZ Lakeview", File.ReadAllText(Path.Combine(h.Sim, "AppData", "Roaming", "Lockheed Martin", "Prepar3d", "scenery.cfg")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CYYJOverVictoriaPlus_YesDeletesItsCopyThere_AndCopiesTheUpdates()
         Const VICPLUS_KEY As String = "HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Uninstall\VicPlusFSX_is1"
         Using h As New Harness()

@@ -16,6 +16,7 @@ Public Class JobTests
             Assert.False(f.gbLights.Visible)
             Assert.True(f.chkCustomAI_1.Visible)
             Assert.Equal("Test Field", f.tbSL_Name.Text)
+            File.Delete(Path.Combine(h.Sim, "P3Dv1", "Prepar3D.exe"))
             f.rbPv1.PerformClick()
             Assert.Equal({"The Installer was unable to find P3Dv1."}, h.Prompts)
         End Using
@@ -44,6 +45,7 @@ Public Class JobTests
     <Fact>
     Public Sub TypeSimulatorFolder_WarnsWithoutItsExe_AndAGoodOneServesTheInstall()
         Using h As New Harness()
+            File.Delete(Path.Combine(h.Sim, "P3Dv1", "Prepar3D.exe"))
             Dim f = h.Open()
             f.rbPv1.PerformClick()
             Harness.TypeAndLeave(f.tbPath_FS, h.Sim)

@@ -1,1 +1,1 @@
-Placeholder for fx_CZZZ_beacon.fx in the stand-in add-on archive.
+Placeholder for the PV2 fx_CZZZ_beacon.fx in the stand-in add-on archive.
