@@ -96,10 +96,10 @@ Partial Public Class FS_Installer
         End If
 
         If (bInstall) Then
-            sFolder = Path.GetFullPath(sFolder)
             ' A "PV2" folder beside sFolder replaces it when Pv2 is selected.
-            sFolder_temp = Path.GetDirectoryName(sFolder) & "\PV2"
+            sFolder_temp = Path.GetFullPath(Path.GetDirectoryName(sFolder) & "\PV2")
             If (rbPv2.Checked And FolderExists(sFolder_temp, False)) Then sFolder = sFolder_temp
+            sFolder = Path.GetFullPath(sFolder)
 
             For Each sPath In My.Computer.FileSystem.GetFiles(sFolder, SearchSub, "*.bgl")
                 sVer_File = ""

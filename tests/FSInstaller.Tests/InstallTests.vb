@@ -58,7 +58,7 @@ Public Class InstallTests
             h.Answer(DialogResult.Yes, DialogResult.No)
             f.btnInstall.PerformClick()
             Dim sScenery = Path.Combine(sP3D, "Addon Scenery", "CZZZ Lakeview", "CZZZ Lakeview", "scenery")
-            For Each sFile In {"ADE_CZZZ_Custom_Lights.bgl.xxx", "ADE_CZZZ_Stock_Lights.bgl", "Dock_Lit.bgl"}
+            For Each sFile In {"ADE_CZZZ_Custom_Lights.bgl.xxx", "ADE_CZZZ_Stock_Lights.bgl", "Dock_Lit.bgl", "Boathouse_CZZZ.bgl"}
                 Assert.True(File.Exists(Path.Combine(sScenery, sFile)), sFile)
             Next
             Assert.False(File.Exists(Path.Combine(sScenery, "Dock_Planks.bgl")))
