@@ -428,12 +428,14 @@ Partial Public Class FS_Installer
         chkCustomAI_6.Visible = CUSTOM_AI_6 <> ""
 
         ' set all checkboxes to checked as needed
-        chkCustomAI_1.Checked = chkCustomAI_1.Visible
-        chkCustomAI_2.Checked = chkCustomAI_2.Visible
-        chkCustomAI_3.Checked = chkCustomAI_3.Visible
-        chkCustomAI_4.Checked = chkCustomAI_4.Visible
-        chkCustomAI_5.Checked = chkCustomAI_5.Visible
-        chkCustomAI_6.Checked = chkCustomAI_6.Visible
+        If bCheck Then
+            chkCustomAI_1.Checked = chkCustomAI_1.Visible
+            chkCustomAI_2.Checked = chkCustomAI_2.Visible
+            chkCustomAI_3.Checked = chkCustomAI_3.Visible
+            chkCustomAI_4.Checked = chkCustomAI_4.Visible
+            chkCustomAI_5.Checked = chkCustomAI_5.Visible
+            chkCustomAI_6.Checked = chkCustomAI_6.Visible
+        End If
 
         ' if there is an AI block
         If chkCustomAI_1.Visible Or AIRCRAFT Then
@@ -491,12 +493,11 @@ Partial Public Class FS_Installer
                 tbPath_AC.Location = New Point(chkInstallACs.Location.X + chkInstallACs.Width, nY + (btnPath_AC.Height - tbPath_AC.Height) \ 2)
                 ' The text box stretches to stop one font height short of the browse button.
                 tbPath_AC.Width = btnPath_AC.Location.X - FontHeight - tbPath_AC.Location.X
-            Else
-                chkInstallACs.Visible = AIRCRAFT
-                tbPath_AC.Visible = AIRCRAFT
-                btnPath_AC.Visible = AIRCRAFT
             End If
         End If
+        chkInstallACs.Visible = AIRCRAFT
+        tbPath_AC.Visible = AIRCRAFT
+        btnPath_AC.Visible = AIRCRAFT
         Return nY + FontHeight
     End Function
 

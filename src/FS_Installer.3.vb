@@ -149,6 +149,7 @@ Partial Public Class FS_Installer
              FileExists(GetFileFolder(sPath_Update) & "\fsx.exe", False) Or
              FileExists(GetFileFolder(sPath_Update) & "\Prepar3D.exe", False)) Then
          MsgBox(AIRPORT & " must be installed in a separate folder in Addon Scenery.")
+         tbPath_Install.Text = ""
          Return tbPath_Install.Text
       End If
 
@@ -173,7 +174,7 @@ Partial Public Class FS_Installer
                            sAns = "How about """
                         End If
                         If MsgBox(sAns & sPrevFolder & """?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                           tbPath_Install.Text = tbPath_Install.Text & "\" & sPrevFolder
+                           tbPath_Install.Text = tbPath_Install.Text & sPrevFolder.Substring(0, sPrevFolder.Length - sTopFolder.Length - 1)
                            iInstances = 1
                            Exit For
                         End If
@@ -194,7 +195,7 @@ Partial Public Class FS_Installer
             End If
          ElseIf iInstances > 1 Then
             If MsgBox("How about """ & sPrevFolder & """?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-               tbPath_Install.Text = tbPath_Install.Text & "\" & sPrevFolder
+               tbPath_Install.Text = tbPath_Install.Text & sPrevFolder.Substring(0, sPrevFolder.Length - sTopFolder.Length - 1)
             Else
                tbPath_Install.Text = ""
             End If
@@ -602,8 +603,8 @@ Partial Public Class FS_Installer
             bUpdate_Pv2 = rbUpdate.Checked
          End If
 
-         CheckCurrentStatus()
          SetVer()
+         CheckCurrentStatus()
          ConfigurePanel(True)
          EnableControls()
       End If

@@ -312,7 +312,7 @@ Partial Public Class FS_Installer
                         If (Not FolderExists(sTopFolder & "\" & sTopFolder_n, False)) Then
                             ' For CYBL, a folder named "CYBL_" plus the archive name from its
                             ' ninth character on also counts as already installed.
-                            If Not (AIRPORT.Equals("CYBL") And FolderExists(sTopFolder & "\CYBL_" & sTopFolder_n.Substring(8), False)) Then
+                            If Not (AIRPORT.Equals("CYBL") AndAlso FolderExists(sTopFolder & "\CYBL_" & sTopFolder_n.Substring(8), False)) Then
                                 Continue For
                             End If
                         End If
@@ -695,7 +695,8 @@ Partial Public Class FS_Installer
         sMsg &= "."
 
         If chkCustomAI_1.Checked Or chkCustomAI_2.Checked Or chkCustomAI_3.Checked Or chkStaticAC_1.Checked _
-                     Or chkStaticAC_2.Checked Or chkStaticAC_3.Checked Or chkStaticAC_4.Checked Or chkStaticAC_5.Checked Then
+                     Or chkStaticAC_2.Checked Or chkStaticAC_3.Checked Or chkStaticAC_4.Checked Or chkStaticAC_5.Checked _
+                     Or chkStaticAC_6.Checked Or chkCustomAI_4.Checked Or chkCustomAI_5.Checked Or chkCustomAI_6.Checked Then
             sMsg &= vbCrLf & vbCrLf & "As well, one or more categories of static aircraft, AI aircraft and/or AI traffic files are to be installed."
         End If
 
@@ -706,7 +707,7 @@ Partial Public Class FS_Installer
             If Not sMsgAddOns = "" Then sMsg &= "any other add-ons with which you have specified compatibility"
 
             If Not HTAI_CESSNAS = "" Then
-                If Not sMsgAddOns = "" Then sMsg &= "and "
+                If Not sMsgAddOns = "" Then sMsg &= " and "
                 sMsg &= "the HTAI Single-Prop Cessna package"
             End If
 

@@ -27,11 +27,11 @@ Partial Public Class FS_Installer
             Exit Sub
         End If
 
-        If Not My.Computer.FileSystem.DirectoryExists(sFolder_Install) Then
-            My.Computer.FileSystem.CreateDirectory(sFolder_Install)
-        End If
-
         Try
+            If Not My.Computer.FileSystem.DirectoryExists(sFolder_Install) Then
+                My.Computer.FileSystem.CreateDirectory(sFolder_Install)
+            End If
+
             sTopFolder = TOPFOLDER
 
             sFolder_Compatibility = sFolder_Install & "\" & "Compatibility Files"
@@ -95,11 +95,11 @@ Partial Public Class FS_Installer
                     If (rbCompatibility_Multiple.Checked AndAlso
                         (SceneryLibrary((sFolder_Compatibility & "\Default"), True, "Enable for Default (" & tbSL_Name.Text & ")", False, True) <= 0 Or
                         (chkUT.Checked AndAlso SceneryLibrary((sFolder_Compatibility & "\UT"), True, "Enable for UT (" & tbSL_Name.Text & ")", False, False) <= 0) Or
-                        (chkPNW.Checked AndAlso SceneryLibrary((sFolder_Compatibility & "\PNW"), True, "Enable for ORBX PNW (" & tbSL_Name.Text & ")", False, False) <= 0))) Or
+                        (chkPNW.Checked AndAlso SceneryLibrary((sFolder_Compatibility & "\PNW"), True, "Enable for ORBX PNW (" & tbSL_Name.Text & ")", False, False) <= 0) Or
                         (chkVanPlus.Checked AndAlso SceneryLibrary((sFolder_Compatibility & "\VanPlus"), True, "Enable for VanPlus (" & tbSL_Name.Text & ")", False, False) <= 0) Or
                         (chkVicPlus.Checked AndAlso SceneryLibrary((sFolder_Compatibility & "\VicPlus"), True, "Enable for VicPlus (" & tbSL_Name.Text & ")", False, False) <= 0) Or
                         (chkBCRoads.Checked AndAlso SceneryLibrary((sFolder_Compatibility & "\BCRoads"), True, "Enable for BC Roads (" & tbSL_Name.Text & ")", False, False) <= 0) Or
-                        (chkEVI.Checked AndAlso SceneryLibrary((sFolder_Compatibility & "\EVI Shorelines"), True, "Enable for EVI Shorelines (" & tbSL_Name.Text & ")", False, False) <= 0) Or
+                        (chkEVI.Checked AndAlso SceneryLibrary((sFolder_Compatibility & "\EVI Shorelines"), True, "Enable for EVI Shorelines (" & tbSL_Name.Text & ")", False, False) <= 0))) Or
                         (SceneryLibrary(sFolder_Main, True, tbSL_Name.Text, False, True) <= 0) Then
                         sMsg = "However, the installer was unable to create one or more Scenery Library entries."
                     End If
@@ -233,7 +233,7 @@ Partial Public Class FS_Installer
             For Each dir As String In My.Computer.FileSystem.GetDirectories(sFolder_Install,
                 FileIO.SearchOption.SearchTopLevelOnly)
 
-                If Not dir.Equals(Application.StartupPath & "\" & sFolder_bak) Then
+                If Not dir.Replace("/", "\").Equals(sFolder_bak.Replace("/", "\")) Then
                     CopyFolder(dir, sFolder_bak & "\" & Path.GetFileName(dir), True)
                     DeleteFolder(dir, True)
                 End If
@@ -259,7 +259,7 @@ Partial Public Class FS_Installer
 
         ' Traffic files from the previous install are copied back into the new scenery folder.
         ' When nothing was installed before, the backup folder is new and empty.
-        CopyFiles(sFolder_bak & "\" & "scenery", sFolder_Main_Scenery, "traffic*.bgl", False)
+        CopyFiles(sFolder_bak & "\" & sTopFolder & "\scenery", sFolder_Main_Scenery, "traffic*.bgl", False)
 
         My.Forms.ProgressBar.IncProgressBar(1)
     End Sub
@@ -340,20 +340,20 @@ Partial Public Class FS_Installer
     Private Sub InstallOptionalItems()
         Dim bSuccess As Boolean
 
-        ' Only ADE_ files whose path contains "Custom" or "Stock" are touched. Stock lights
+        ' Only ADE_ files whose name contains "Custom" or "Stock" are touched. Stock lights
         ' disable the custom file and both AFLT object files. Custom lights disable the stock
         ' file; otherwise the stock file is re-enabled.
         If CUSTOM_LIGHTS Then
             For Each sFile As String In My.Computer.FileSystem.GetFiles(sFolder_Main_Scenery, FileIO.SearchOption.SearchTopLevelOnly)
                 If GetLastPathElement(sFile).StartsWith("ADE_", StringComparison.OrdinalIgnoreCase) Then
-                    If sFile.IndexOf("Custom", StringComparison.OrdinalIgnoreCase) > 0 Then
+                    If GetLastPathElement(sFile).IndexOf("Custom", StringComparison.OrdinalIgnoreCase) > 0 Then
                         If rbLights_Stock.Checked Then
                             DisableFile(sFile)
 
                             DisableFile(sFolder_Main_Scenery & "\obj_AFLT_Approaches.bgl")
                             DisableFile(sFolder_Main_Scenery & "\obj_AFLT_Thresholds.bgl")
                         End If
-                    ElseIf sFile.IndexOf("Stock", StringComparison.OrdinalIgnoreCase) > 0 Then
+                    ElseIf GetLastPathElement(sFile).IndexOf("Stock", StringComparison.OrdinalIgnoreCase) > 0 Then
                         If rbLights_Custom.Checked Then
                             DisableFile(sFile)
                         Else

@@ -226,9 +226,8 @@ Partial Public Class FS_Installer
 
         If FolderExists(sFolder_Source, False) Then
 
-            sFolderBase = GetLastPathElement(sFolder_Source)
-
             For Each sFolder In My.Computer.FileSystem.GetDirectories(sFolder_Source, FileIO.SearchOption.SearchTopLevelOnly)
+                sFolderBase = GetLastPathElement(sFolder)
                 My.Computer.FileSystem.MoveDirectory(sFolder, sFolder_Dest & "\" & sFolderBase, True)
             Next
 
@@ -605,10 +604,9 @@ Partial Public Class FS_Installer
                             ' starts with "[".
                             If sLine.StartsWith("[") Then Exit For
                             If sLine.StartsWith("SimObjectPaths.", StringComparison.OrdinalIgnoreCase) Then
-                                ' Takes the text after the first "=". A line without "=" matches
-                                ' the appended "= " and yields " ", which trims to "" and is
-                                ' skipped.
-                                sLine = sLine.Substring((sLine & "= ").IndexOf("=") + 1)
+                                ' Takes the text after the first "=". A line without "=" yields
+                                ' "" and is skipped.
+                                sLine = sLine.Substring(Math.Min((sLine & "=").IndexOf("=") + 1, sLine.Length))
                                 sLine = sLine.Substring(0, (sLine & vbCrLf).IndexOf(vbCrLf))
                                 ' Strips a trailing "//" comment.
                                 ' "SimObjectPaths.1=SimObjects\Airplanes // x" gives

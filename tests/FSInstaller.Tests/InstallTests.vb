@@ -112,6 +112,8 @@ Public Class InstallTests
     Public Sub Update_FindsTheInstallAndKeepsOneLibraryEntry()
         Using h As New Harness()
             Dim sScenery = Path.Combine(NewFsxInstall(h), "CZZZ Lakeview", "scenery")
+            ' the mask traffic*.bgl is case-sensitive here
+            File.WriteAllText(Path.Combine(sScenery, "traffic_CZZZ_Earlier.bgl"), "kept")
             Dim f = h.Form
             f.rbUpdate.PerformClick()
             Assert.EndsWith("FSX\Addon Scenery\CZZZ Lakeview", f.tbPath_Install.Text)
@@ -123,6 +125,7 @@ Public Class InstallTests
             Assert.True(File.Exists(Path.Combine(sScenery, "Trees_CZZZ.bgl.xxx")))
             Assert.False(File.Exists(Path.Combine(sScenery, "Trees_CZZZ.bgl")))
             Assert.True(File.Exists(Path.Combine(sScenery, "AFX_CZZZ.bgl")))
+            Assert.Equal("kept", File.ReadAllText(Path.Combine(sScenery, "traffic_CZZZ_Earlier.bgl")))
             Dim sLibrary = File.ReadAllText(Path.Combine(h.FsxProfile, "scenery.cfg"))
             Assert.Single(Split(sLibrary, "Local=Addon Scenery\CZZZ Lakeview\CZZZ Lakeview").Skip(1))
             Assert.False(Directory.Exists(Path.Combine(sScenery, "..", "..", "CZZZInstall_bak")))

@@ -102,6 +102,20 @@ Public Class JobTests
             Harness.TypeAndLeave(f.tbPath_Install, f.tbPath_FS.Text & "\Addon Scenery\Other")
             Assert.Single(h.Prompts)
             Assert.True(f.btnInstall.Enabled)
+            ' the simulator's own Addon Scenery is refused (the check asks for fsx.exe, which Windows finds as FSX.exe)
+            File.WriteAllText(Path.Combine(h.Sim, "FSX", "fsx.exe"), "")
+            Harness.TypeAndLeave(f.tbPath_Install, f.tbPath_FS.Text & "\Addon Scenery")
+            Assert.Equal("CZZZ must be installed in a separate folder in Addon Scenery.", h.Prompts.Last())
+            Assert.Equal("", f.tbPath_Install.Text)
+            ' of two copies, the one taken is the folder that holds its top folder
+            Dim sCopies = f.tbPath_FS.Text & "\Addon Scenery\Copies"
+            For Each sCopy In {"Copy A", "Copy B"}
+                Directory.CreateDirectory(sCopies & "\" & sCopy & "\CZZZ Lakeview\scenery")
+                File.WriteAllText(sCopies & "\" & sCopy & "\CZZZ Lakeview\scenery\AFX_CZZZ.bgl", "")
+            Next
+            h.Answer(DialogResult.Yes)
+            Harness.TypeAndLeave(f.tbPath_Install, sCopies)
+            Assert.Contains(f.tbPath_Install.Text, {sCopies & "\Copy A", sCopies & "\Copy B"})
         End Using
     End Sub
 
@@ -175,6 +189,15 @@ Public Class JobTests
             Harness.Click(f.chkInstallACs)
             Assert.Equal(2, h.Prompts.Count)
         End Using
+        ' an archive aircraft folder with a short name is looked for under that name alone
+        Using h As New Harness()
+            Directory.CreateDirectory(Path.Combine(h.Archive, "AI", "Floatplanes", "Aircraft", "Cub"))
+            Dim f = h.OpenNewFsx()
+            Harness.Click(f.chkCustomAI_1)
+            Harness.Click(f.chkInstallACs)
+            Assert.True(f.chkInstallACs.Checked)
+            Assert.Empty(h.Prompts)
+        End Using
     End Sub
 
     <Fact>
@@ -198,6 +221,11 @@ Public Class JobTests
     Public Sub Install_StopsWhenTheFolderCannotBeWritten()
         Using h As New Harness()
             Dim f = h.OpenNewFsx()
+            File.WriteAllText(f.tbPath_Install.Text, "a file where the install folder is to be made")
+            f.btnInstall.PerformClick()
+            Assert.StartsWith("Unable to access """ & f.tbPath_Install.Text & """ or one of its sub-folders.", h.Prompts.Single())
+            File.Delete(f.tbPath_Install.Text)
+            h.Prompts.Clear()
             Directory.CreateDirectory(f.tbPath_Install.Text)
             File.WriteAllText(f.tbPath_Install.Text & "/CZZZ_Install_Test", "a file where the write test makes a folder")
             f.btnInstall.PerformClick()

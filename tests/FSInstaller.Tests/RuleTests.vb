@@ -84,6 +84,23 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub MoveFolder_KeepsEachSubfolderUnderItsOwnName()
+        Using h As New Harness(False)
+            h.Form = New FS_Installer.FS_Installer()
+            Dim sSource = Path.Combine(h.Root, "Old")
+            Dim sDest = Path.Combine(h.Root, "New")
+            For Each sSub In {"scenery", "texture"}
+                Directory.CreateDirectory(Path.Combine(sSource, sSub))
+                File.WriteAllText(Path.Combine(sSource, sSub, "x.txt"), sSub)
+            Next
+            Directory.CreateDirectory(sDest)
+            h.Form.MoveFolder(sSource, sDest)
+            Assert.Equal("scenery", File.ReadAllText(Path.Combine(sDest, "scenery", "x.txt")))
+            Assert.Equal("texture", File.ReadAllText(Path.Combine(sDest, "texture", "x.txt")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WriteTextFile_KeepsAUtf16FileUtf16()
         Using h As New Harness(False)
             h.Form = New FS_Installer.FS_Installer()
