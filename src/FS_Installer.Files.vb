@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Text
 Imports Ionic.Zip
 
 Partial Public Class FS_Installer

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Text
 
 Partial Public Class FS_Installer
     Inherits System.Windows.Forms.Form

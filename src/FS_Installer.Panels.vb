@@ -1,8 +1,4 @@
-Imports System.Runtime.InteropServices
-Imports System.IO
 Imports Microsoft.Win32
-Imports Ionic
-Imports Ionic.Zip
 
 Partial Public Class FS_Installer
     Inherits Form

@@ -1,10 +1,3 @@
-Imports System.IO
-Imports System.Runtime.InteropServices.Marshal
-Imports Ionic.Zip
-Imports Microsoft.VisualBasic.FileIO
-Imports Microsoft.VisualBasic.FileIO.SearchOption
-Imports System.Security.AccessControl
-
 Partial Public Class FS_Installer
    Inherits System.Windows.Forms.Form
 

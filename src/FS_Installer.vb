@@ -1,8 +1,3 @@
-Imports System.IO
-Imports Microsoft
-Imports System.Security.AccessControl
-Imports System.Runtime.InteropServices
-
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class FS_Installer
     Inherits System.Windows.Forms.Form
