@@ -86,7 +86,7 @@ Partial Public Class FS_Installer
         Dim sPath As String
         Dim SearchSub As FileIO.SearchOption
         Dim sVer_File As String = ""
-        Dim sName_ADDON As String
+        Dim sName_File As String
 
         If (bSearchAllSubs) Then
             SearchSub = FileIO.SearchOption.SearchAllSubDirectories
@@ -104,16 +104,16 @@ Partial Public Class FS_Installer
                 sVer_File = ""
                 ' Later checks override earlier ones, so a name tagged both "_9." and "_X." counts
                 ' as FSX.
-                If (sPath.IndexOf("_PV2.") > 0 Or sPath.IndexOf("_P.") > 0) Then sVer_File = VER_Pv2
+                If (sPath.IndexOf("_PV2.") > 0 Or sPath.IndexOf("_P.") > 0) Then sVer_File = VER_PV2
                 If (sPath.IndexOf("_FS9.") > 0 Or sPath.IndexOf("_9.") > 0) Then sVer_File = VER_FS9
                 If (sPath.IndexOf("_FSX.") > 0 Or sPath.IndexOf("_X.") > 0) Then sVer_File = VER_FSX
 
                 ' The file is copied if it has no version tag, matches the installed version, or
                 ' is tagged Pv2 while Pv2 is selected.
-                If ((sVer_File = "" Or sVer_File.Equals(sVer_Install)) Or (sVer_File.Equals(VER_Pv2) And rbPv2.Checked)) Then CopyFileToFolder(sPath, sFolder_Main_Scenery, False)
+                If ((sVer_File = "" Or sVer_File.Equals(sVer_Install)) Or (sVer_File.Equals(VER_PV2) And rbPv2.Checked)) Then CopyFileToFolder(sPath, sFolder_Main_Scenery, False)
 
-                sName_ADDON = Path.GetFileName(sPath)
-                If (Not bEnable) Then RenameFile(sFolder_Main_Scenery & "\" & sName_ADDON, sName_ADDON & ".xxx")
+                sName_File = Path.GetFileName(sPath)
+                If (Not bEnable) Then RenameFile(sFolder_Main_Scenery & "\" & sName_File, sName_File & ".xxx")
             Next
             ' Textures from every subfolder are copied flat into the single texture folder.
             For Each sPath In My.Computer.FileSystem.GetFiles(sFolder, FileIO.SearchOption.SearchAllSubDirectories, "*.bmp")
@@ -128,7 +128,7 @@ Partial Public Class FS_Installer
             ' sVer_File holds the tag of the last .bgl enumerated. The PV2 subfolder is used only
             ' when that file was Pv2-tagged; otherwise the FS9 or FSX subfolder is chosen by the
             ' installed version.
-            If (FolderExists(sFolder & "\PV2", False) And sVer_File.Equals(VER_Pv2)) Then
+            If (FolderExists(sFolder & "\PV2", False) And sVer_File.Equals(VER_PV2)) Then
                 InstallFilesInFolder(sFolder & "\PV2", bInstall, bEnable, False)
             Else
                 If (FolderExists(sFolder & "\FS9", False) And sVer_Install.Equals(VER_FS9)) Then InstallFilesInFolder(sFolder & "\FS9", bInstall, bEnable, False)
@@ -199,7 +199,7 @@ Partial Public Class FS_Installer
 
         ' Pv2 takes its effects from its own archive folder. The common archive effects are copied
         ' afterwards.
-        If (sVer = VER_Pv2) Then sFolder_SE = sFolder_Archive & "\Pv2" Else sFolder_SE = sFolder_Unique
+        If (sVer = VER_PV2) Then sFolder_SE = sFolder_Archive & "\Pv2" Else sFolder_SE = sFolder_Unique
 
         CopyFiles(sFolder_SE & "\Effects", sFolder_FS & "\Effects", "", False)
         CopyFiles(sFolder_Archive & "\Effects", sFolder_FS & "\Effects", "", False)
@@ -231,8 +231,8 @@ Partial Public Class FS_Installer
 
     Private Sub SaveAI(ByVal sFolder_AI As String, ByVal bEnable As Boolean)
 
-        Dim Lines() As String
-        Dim Answer() As String
+        Dim aFields() As String
+        Dim aItems() As String
         Dim sPath_Main As String
         Dim sFolder_Airport As String
         Dim sFolder_Texture As String
@@ -249,11 +249,11 @@ Partial Public Class FS_Installer
         ' commas. Without a "|", the call only advances the progress bar.
         If (sFolder_AI.IndexOf("|") >= 0) Then
 
-            Lines = Split(sFolder_AI, "|")
+            aFields = Split(sFolder_AI, "|")
 
-            Answer = Split(Lines(1), ",")
+            aItems = Split(aFields(1), ",")
 
-            For Each sFolder_Airport In Answer
+            For Each sFolder_Airport In aItems
                 sFolder_Airport = sFolder_Airport.Trim
                 sFolder_AI = sFolder_Archive & "\AI\" & sFolder_Airport
 
@@ -318,9 +318,9 @@ Partial Public Class FS_Installer
             Next
 
             'Disable land class files
-            If (Lines.Count > 2) Then
-                Answer = Split(Lines(2), ",")
-                For Each sFile_old In Answer
+            If (aFields.Count > 2) Then
+                aItems = Split(aFields(2), ",")
+                For Each sFile_old In aItems
                     i = sFile_old.IndexOf("*")
                     If (i > 0) Then
                         ' The "*" becomes "_" plus the installed version, so "LC*.bgl" turns into
@@ -376,7 +376,7 @@ Partial Public Class FS_Installer
     ''' <summary>
     ''' Focusing on a click raises GotFocus, which refreshes the controls through Form_Activated.
     ''' </summary>
-    Private Sub Form_GotFocus(sender As Object, e As EventArgs) Handles Me.MouseClick
+    Private Sub Form_MouseClick(sender As Object, e As EventArgs) Handles Me.MouseClick
         Me.Focus()
     End Sub
 
@@ -538,21 +538,21 @@ Partial Public Class FS_Installer
         Dim iEntry_End As Integer
         Dim sLine As String
         Dim sFile, sPath As String
-        Dim Answer() As String = Nothing
+        Dim aLines() As String = Nothing
 
         iArea_Max = 0
         iLayer_Max = 0
 
         sPath = FindSceneryLibrary()
         If (sPath <> "" And sLocal <> "") Then
-            If (ReadTextFile_Line(sPath, Answer)) Then
+            If (ReadTextFile_Line(sPath, aLines)) Then
                 Const iArea_Val As Integer = 6
 
                 iArea = -1
                 iEntry_Start = -1
 
-                For i = 0 To Answer.Length - 1
-                    sLine = Answer(i).Trim()
+                For i = 0 To aLines.Length - 1
+                    sLine = aLines(i).Trim()
                     If (sLine.TrimStart.StartsWith("[Area.", StringComparison.OrdinalIgnoreCase)) Then
                         iArea = i
                         ' The number starts after "[Area.", which is 6 characters, and Val reads
@@ -571,15 +571,15 @@ Partial Public Class FS_Installer
                                     ' every line up to the next "[Area." header or the end of the
                                     ' file. iEntry_Start keeps the line after the first cleared
                                     ' header, and the shift below starts from there.
-                                    Do While iEntry_End < Answer.Length AndAlso Not Answer(iEntry_End).TrimStart.StartsWith("[Area.", StringComparison.OrdinalIgnoreCase)
+                                    Do While iEntry_End < aLines.Length AndAlso Not aLines(iEntry_End).TrimStart.StartsWith("[Area.", StringComparison.OrdinalIgnoreCase)
                                         If (iEntry_Start = -1) Then iEntry_Start = iEntry_End
                                         iEntry_End = iArea
                                         Do
-                                            Answer(iEntry_End) = ""
+                                            aLines(iEntry_End) = ""
                                             iEntry_End = iEntry_End + 1
 
-                                            If (iEntry_End >= Answer.Length) Then Exit Do 'Reached the end of the file
-                                        Loop Until Answer(iEntry_End).TrimStart.StartsWith("[Area.", StringComparison.OrdinalIgnoreCase) 'Reached start of next entry
+                                            If (iEntry_End >= aLines.Length) Then Exit Do 'Reached the end of the file
+                                        Loop Until aLines(iEntry_End).TrimStart.StartsWith("[Area.", StringComparison.OrdinalIgnoreCase) 'Reached start of next entry
                                         Exit Do
                                     Loop
 
@@ -627,23 +627,23 @@ Partial Public Class FS_Installer
                     If (bDelete And iEntry_Start >= 0) Then
                         'Shift remaining lines down
                         iEntry_End = iEntry_Start
-                        For i = iEntry_Start To Answer.Length - 1
+                        For i = iEntry_Start To aLines.Length - 1
                             ' A line is kept if it is the first line, has text, or follows a line
                             ' with text. Runs of blank lines left by cleared entries shrink to one
                             ' blank line.
-                            If (i = 0 Or Answer(i).Trim <> "" Or Answer(i - 1).Trim <> "") Then
-                                Answer(iEntry_End) = Answer(i)
+                            If (i = 0 Or aLines(i).Trim <> "" Or aLines(i - 1).Trim <> "") Then
+                                aLines(iEntry_End) = aLines(i)
                                 iEntry_End += 1
                             End If
                         Next
 
                         ' The array is cut to the lines that were kept. Lines before iEntry_Start
                         ' are never moved.
-                        ReDim Preserve Answer(0 To iEntry_End - 1)
+                        ReDim Preserve aLines(0 To iEntry_End - 1)
 
                         DeleteFile(sPath)
 
-                        If (WriteTextFile(sPath, Join(Answer, vbCrLf), False, Nothing)) Then
+                        If (WriteTextFile(sPath, Join(aLines, vbCrLf), False, Nothing)) Then
                             Return 1
                         Else
                             Return -1
@@ -748,16 +748,16 @@ Partial Public Class FS_Installer
     End Function
 
     Friend Function ReadTextFile_List(ByVal sPath As String, ByRef listFile As List(Of String)) As Integer
-        Dim file_Out As StreamReader = Nothing
+        Dim file_In As StreamReader = Nothing
 
         ' Returns 1 when read, 0 when the file is missing, and -1 on a read error.
         If (FileExists(sPath, False)) Then
             Try
-                file_Out = My.Computer.FileSystem.OpenTextFileReader(sPath, System.Text.Encoding.Default)
+                file_In = My.Computer.FileSystem.OpenTextFileReader(sPath, System.Text.Encoding.Default)
 
-                Do While Not file_Out.EndOfStream
+                Do While Not file_In.EndOfStream
                     ' Lines are added to whatever listFile already holds.
-                    listFile.Add(file_Out.ReadLine().Trim)
+                    listFile.Add(file_In.ReadLine().Trim)
                 Loop
 
                 Return 1
@@ -765,9 +765,9 @@ Partial Public Class FS_Installer
                 MsgBox("Unable to read " & sPath & vbCrLf & vbCrLf & ex.Message)
                 Return -1
             Finally
-                If (file_Out IsNot Nothing) Then
-                    file_Out.Close()
-                    file_Out.Dispose()
+                If (file_In IsNot Nothing) Then
+                    file_In.Close()
+                    file_In.Dispose()
                 End If
             End Try
         Else

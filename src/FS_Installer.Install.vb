@@ -117,17 +117,15 @@ Partial Public Class FS_Installer
                 'If CYYJ, installing FSX/Pv1 and has Vic+/VanPlus version alreay installed
                 If bCYYJ AndAlso bInstalled_VicPlus_V7 Then
                     If (sVer = VER_FSX) Or (sVer = VER_PV1) Then
-                        ' This local hides the field of the same name, so the Vic+ path never
-                        ' replaces the main scenery folder used by the install steps.
-                        Dim sFolder_Main_Scenery As String
+                        Dim sFolder_VicPlus_Scenery As String
                         If My.Computer.FileSystem.GetFiles(sPath_Installed_VicPlus_V7 & "\VicPlus Higher Priority",
                                                             FileIO.SearchOption.SearchAllSubDirectories, "CVX_CYYJ_Flatten.bgl").Count > 0 Then
                             If MsgBox("Victoria+ FX Ver. 7 still contains an earlier version of CYYJ. This may unnecessarily consume system resources.  Would you like that version of CYYJ deleted from Vic+?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                                sFolder_Main_Scenery = sPath_Installed_VicPlus_V7 & "\VicPlus Higher Priority\scenery"
-                                DeleteCYYJFromVicPlus(sFolder_Main_Scenery, sPath_Installed_VicPlus_V7)
+                                sFolder_VicPlus_Scenery = sPath_Installed_VicPlus_V7 & "\VicPlus Higher Priority\scenery"
+                                DeleteCYYJFromVicPlus(sFolder_VicPlus_Scenery, sPath_Installed_VicPlus_V7)
                                 ' Runs after the deletions so that wide patterns such as obj_*.bgl
                                 ' do not remove the update files just copied.
-                                CopyFiles(sFolder_Archive & "Other\FSX\VicPlus FSX Updates\scenery", sFolder_Main_Scenery, "", False)
+                                CopyFiles(sFolder_Archive & "Other\FSX\VicPlus FSX Updates\scenery", sFolder_VicPlus_Scenery, "", False)
                                 MsgBox("CYYJ deleted from Victoria+ FSX")
                             End If
                         End If
@@ -198,30 +196,26 @@ Partial Public Class FS_Installer
 
     End Sub
 
-    ''' <summary>
-    ''' The second parameter is the Vic+ root, not this add-on's install folder; it hides the field
-    ''' of the same name.
-    ''' </summary>
-    Private Sub DeleteCYYJFromVicPlus(sFolder_Main_Scenery As String, sFolder_Install As String)
-        DeleteFiles(sFolder_Main_Scenery, "0_Def*Excludes_x.bgl")
-        DeleteFiles(sFolder_Main_Scenery, "CVX_CYYJ_*.bgl")
-        DeleteFile(sFolder_Main_Scenery & "\" & "AFX_CYYJ Victoria International.bgl")
-        DeleteFile(sFolder_Main_Scenery & "\" & "1_CYYJ_Approaches.bgl")
-        DeleteFile(sFolder_Main_Scenery & "\" & "Sidney_W.bgl")
-        DeleteFile(sFolder_Main_Scenery & "\" & "facility_CAP5.bgl")
-        DeleteFiles(sFolder_Main_Scenery, "ADE_CYYJ_*.bgl")
-        DeleteFiles(sFolder_Main_Scenery, "gp_*.bgl")
-        DeleteFiles(sFolder_Main_Scenery, "gi_*.bgl")
-        DeleteFiles(sFolder_Main_Scenery, "obj_*.bgl")
-        DeleteFiles(sFolder_Main_Scenery, "lib_*.bgl")
-        DeleteFiles(sFolder_Main_Scenery, "FBP_*.bgl")
-        DeleteFiles(sFolder_Main_Scenery, "Terminal - *Wall_FSX.bgl")
-        DeleteFiles(sFolder_Main_Scenery, "VFC *Fence_FSX.bgl")
-        DeleteFile(sFolder_Main_Scenery & "\Hedge-27_FSX.bgl")
-        DeleteFiles(sFolder_Main_Scenery, "CCGS_Laurier*.bgl")
+    Private Sub DeleteCYYJFromVicPlus(sFolder_VicPlus_Scenery As String, sFolder_VicPlus As String)
+        DeleteFiles(sFolder_VicPlus_Scenery, "0_Def*Excludes_x.bgl")
+        DeleteFiles(sFolder_VicPlus_Scenery, "CVX_CYYJ_*.bgl")
+        DeleteFile(sFolder_VicPlus_Scenery & "\" & "AFX_CYYJ Victoria International.bgl")
+        DeleteFile(sFolder_VicPlus_Scenery & "\" & "1_CYYJ_Approaches.bgl")
+        DeleteFile(sFolder_VicPlus_Scenery & "\" & "Sidney_W.bgl")
+        DeleteFile(sFolder_VicPlus_Scenery & "\" & "facility_CAP5.bgl")
+        DeleteFiles(sFolder_VicPlus_Scenery, "ADE_CYYJ_*.bgl")
+        DeleteFiles(sFolder_VicPlus_Scenery, "gp_*.bgl")
+        DeleteFiles(sFolder_VicPlus_Scenery, "gi_*.bgl")
+        DeleteFiles(sFolder_VicPlus_Scenery, "obj_*.bgl")
+        DeleteFiles(sFolder_VicPlus_Scenery, "lib_*.bgl")
+        DeleteFiles(sFolder_VicPlus_Scenery, "FBP_*.bgl")
+        DeleteFiles(sFolder_VicPlus_Scenery, "Terminal - *Wall_FSX.bgl")
+        DeleteFiles(sFolder_VicPlus_Scenery, "VFC *Fence_FSX.bgl")
+        DeleteFile(sFolder_VicPlus_Scenery & "\Hedge-27_FSX.bgl")
+        DeleteFiles(sFolder_VicPlus_Scenery, "CCGS_Laurier*.bgl")
 
-        DeleteFolder(sFolder_Install & "\" & "CYYJ Compatability Files", False)
-        DeleteFolder(sFolder_Install & "\" & "CYYJ Optional Scenery", False)
+        DeleteFolder(sFolder_VicPlus & "\" & "CYYJ Compatability Files", False)
+        DeleteFolder(sFolder_VicPlus & "\" & "CYYJ Optional Scenery", False)
     End Sub
 
     Private Sub InitializeFolder()
@@ -266,8 +260,8 @@ Partial Public Class FS_Installer
 
     Private Sub InstallBaseFiles()
         Dim iPos As Integer
-        Dim aEXCLUDE() As String
-        Dim sACVer, sAC2 As String
+        Dim aStaticAC() As String
+        Dim sACVer, sStaticAC As String
 
         My.Forms.ProgressBar.UpdateProgressBar(-1, -1, "Installing base files")
 
@@ -280,12 +274,12 @@ Partial Public Class FS_Installer
         CopyFolder(sFolder_Unique & "\Effects", sFolder_FS & "\" & "Effects", False)
 
         If STATIC_AC_0 <> "" Then
-            aEXCLUDE = Split(STATIC_AC_0, ",")
+            aStaticAC = Split(STATIC_AC_0, ",")
 
-            For Each sAC2 In aEXCLUDE
-                iPos = sAC2.IndexOf("|")
+            For Each sStaticAC In aStaticAC
+                iPos = sStaticAC.IndexOf("|")
                 If iPos >= 0 Then
-                    sACVer = sAC2.Substring(0, iPos).Trim
+                    sACVer = sStaticAC.Substring(0, iPos).Trim
                 Else
                     sACVer = ""
                 End If
@@ -294,7 +288,7 @@ Partial Public Class FS_Installer
                 ' without "|" always installs, and because iPos is then -1 the whole entry is
                 ' taken as the folder.
                 If sACVer = "" OrElse sACVer.IndexOf(sVer_Install.Substring(sVer_Install.Length - 1)) >= 0 Then
-                    InstallFilesInFolder("Static Aircraft (SAMM)\" & sAC2.Substring(iPos + 1).Trim,
+                    InstallFilesInFolder("Static Aircraft (SAMM)\" & sStaticAC.Substring(iPos + 1).Trim,
                                          True, True, False)
                 End If
 
@@ -313,7 +307,7 @@ Partial Public Class FS_Installer
 
         ' Tested on sVer, since sVer_Install is "FSX" for Pv2. The Pv2 files are laid over the FSX
         ' files so they can replace them, after the lighting files are deleted.
-        If sVer = VER_Pv2 Then
+        If sVer = VER_PV2 Then
 
             DeleteFile(sFolder_Main_Scenery & "\lib_Misc.bgl")
             DeleteFiles(sFolder_Main_Scenery, "ADE_*(*Lights)*.bgl")

@@ -522,7 +522,7 @@ Partial Public Class FS_Installer
         Call EnableControls()
     End Sub
 
-    Private Sub chkEVIs_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkEVI.Click, rbEVI.Click
+    Private Sub chkEVI_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkEVI.Click, rbEVI.Click
         If Not bInstalled_EVI AndAlso SkipCompatibility("EVI Shorelines") Then
             If sender Is chkEVI And chkEVI.Checked Then
                 chkEVI.Checked = False

@@ -518,22 +518,22 @@ Partial Public Class FS_Installer
     Friend Function GetRegItem(sKey As String, sItem As String, fStrip As Boolean, sFile As String, bUninstall As Boolean) As String
         ' look for the key in HKLM or HKCU; return value of the item or empty string
 
-        Dim sX As String = "", sSoft As String, r As RegistryKey, sValue As String = Nothing
+        Dim sWow64 As String = "", sSoft As String, r As RegistryKey, sValue As String = Nothing
 
         Try
             ' find the key; if FS9, this could be in the Wow64 area
             Do
                 ' get the software key name
                 If bUninstall Then
-                    sSoft = "Software\" & sX & "Microsoft\Windows\CurrentVersion\Uninstall\" & sKey
+                    sSoft = "Software\" & sWow64 & "Microsoft\Windows\CurrentVersion\Uninstall\" & sKey
                 ElseIf sKey.StartsWith("Prepar3D v2", StringComparison.OrdinalIgnoreCase) Then
                     ' the current game name pattern
-                    sSoft = "Software\" & sX & "Lockheed Martin\" & sKey
+                    sSoft = "Software\" & sWow64 & "Lockheed Martin\" & sKey
                 ElseIf sKey.StartsWith("Prepar3D", StringComparison.OrdinalIgnoreCase) Then
                     ' this seems to be the beta period and early release game name pattern
-                    sSoft = "Software\" & sX & "LockheedMartin\" & sKey
+                    sSoft = "Software\" & sWow64 & "LockheedMartin\" & sKey
                 Else
-                    sSoft = "Software\" & sX & "Microsoft\Microsoft Games\" & sKey
+                    sSoft = "Software\" & sWow64 & "Microsoft\Microsoft Games\" & sKey
                 End If
                 ' Hives are tried in this order and the first one that opens wins, even if its
                 ' value is missing.
@@ -564,8 +564,8 @@ Partial Public Class FS_Installer
                     r.Close()
                 End If
                 If sValue Is Nothing Then
-                    If sX = "" Then
-                        sX = "Wow6432Node\"
+                    If sWow64 = "" Then
+                        sWow64 = "Wow6432Node\"
                     Else
                         Exit Do
                     End If
@@ -604,7 +604,7 @@ Partial Public Class FS_Installer
             sVer_Name = "P3Dv1"
         ElseIf rbPv2.Checked And sPath_Pv2 <> "" Then
             tbPath_AC.Text = sPath_AC_Pv2
-            If rbNew.Checked Or rbUpdate.Checked Then sVer = VER_Pv2
+            If rbNew.Checked Or rbUpdate.Checked Then sVer = VER_PV2
             sVer_Name = "P3Dv2"
         End If
     End Sub

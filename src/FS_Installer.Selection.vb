@@ -112,7 +112,7 @@ Partial Public Class FS_Installer
 
       Dim iInstances As Integer = 0
       Dim sAns, sPrevFolder, sFile, sPath_Update As String
-      Dim bNewOK As Boolean = Not rbNew.Checked 'if this is true, we're trying to update
+      Dim bUpdate As Boolean = Not rbNew.Checked 'if this is true, we're trying to update
 
       sPrevFolder = ""
       sPath_Update = tbPath_Install.Text
@@ -178,9 +178,9 @@ Partial Public Class FS_Installer
             Next
          End If
 
-         ' bNewOK is False only for a new install, so this branch offers to switch to updating
+         ' bUpdate is False only for a new install, so this branch offers to switch to updating
          ' when a copy is already present.
-         If Not bNewOK And iInstances > 0 Then
+         If Not bUpdate And iInstances > 0 Then
             If MsgBox(AIRPORT & " already installed in this folder.  Update it?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                rbUpdate.Checked = True
             Else
@@ -255,7 +255,7 @@ Partial Public Class FS_Installer
       bFS9 = sVer = VER_FS9
       bFSX = sVer = VER_FSX
       bPv1 = sVer = VER_PV1
-      bPv2 = sVer = VER_Pv2
+      bPv2 = sVer = VER_PV2
 
       bOK = rbFS9.Checked Or rbFSX.Checked Or rbPv1.Checked Or rbPv2.Checked
 
@@ -544,7 +544,7 @@ Partial Public Class FS_Installer
          sPath_Pv1 = tbPath_FS.Text
          sEXEVer = "Prepar3D"
       ElseIf rbPv2.Checked Then
-         sAppVer = VER_Pv2
+         sAppVer = VER_PV2
          sPath_Pv2 = tbPath_FS.Text
          sEXEVer = "Prepar3D"
       End If
@@ -572,7 +572,7 @@ Partial Public Class FS_Installer
    ''' CheckedChanged fires on the button being cleared as well as the one being set. Acting only on
    ''' the checked one makes this run once per change.
    ''' </summary>
-   Private Sub rbFor_CheckedChanged(sender As Object, e As EventArgs) Handles rbNew.CheckedChanged, rbUpdate.CheckedChanged
+   Private Sub rbMode_CheckedChanged(sender As Object, e As EventArgs) Handles rbNew.CheckedChanged, rbUpdate.CheckedChanged
 
       If CType(sender, RadioButton).Checked Then
 

@@ -21,7 +21,7 @@ Partial Public Class FS_Installer
     ''' for sPath_VicPlus.
     ''' </summary>
     Private Const VER_PV1 As String = "Pv1"
-    Private Const VER_Pv2 As String = "Pv2"
+    Private Const VER_PV2 As String = "Pv2"
 
     '================== Sim & Version Selection & Name==================
     Friend AIRPORT As String = "" ' Airport code
@@ -239,7 +239,7 @@ Partial Public Class FS_Installer
     Friend WithEvents gbMode As System.Windows.Forms.GroupBox
     Friend WithEvents rbUpdate As System.Windows.Forms.RadioButton
     Friend WithEvents rbNew As System.Windows.Forms.RadioButton
-    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents lblInstructions As System.Windows.Forms.Label
     Friend WithEvents gbFlightSim As System.Windows.Forms.GroupBox
     Friend WithEvents rbFSX As System.Windows.Forms.RadioButton
     Friend WithEvents rbFS9 As System.Windows.Forms.RadioButton
@@ -333,7 +333,7 @@ Partial Public Class FS_Installer
     'NOTE: The following procedure is required by the Windows Form Designer
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.Label2 = New System.Windows.Forms.Label()
+        Me.lblInstructions = New System.Windows.Forms.Label()
         Me.lblFlightSim = New System.Windows.Forms.Label()
         Me.gbFlightSim = New System.Windows.Forms.GroupBox()
         Me.rbFS9 = New System.Windows.Forms.RadioButton()
@@ -422,12 +422,12 @@ Partial Public Class FS_Installer
         Me.gbVIVA_Version.SuspendLayout()
         Me.SuspendLayout()
         '
-        'Label2
+        'lblInstructions
         '
-        Me.Label2.AutoSize = True
-        Me.Label2.Location = New System.Drawing.Point(12, 9)
-        Me.Label2.Name = "Label2"
-        Me.Label2.Text = "Choose your flight simulator, then a new installation or an update."
+        Me.lblInstructions.AutoSize = True
+        Me.lblInstructions.Location = New System.Drawing.Point(12, 9)
+        Me.lblInstructions.Name = "lblInstructions"
+        Me.lblInstructions.Text = "Choose your flight simulator, then a new installation or an update."
         '
         'lblFlightSim
         '
@@ -862,7 +862,7 @@ Partial Public Class FS_Installer
         '
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.ClientSize = New System.Drawing.Size(640, 560)
-        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.lblInstructions)
         Me.Controls.Add(Me.lblFlightSim)
         Me.Controls.Add(Me.gbFlightSim)
         Me.Controls.Add(Me.lblPath_FS)
