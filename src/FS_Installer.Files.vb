@@ -4,10 +4,6 @@ Imports Ionic.Zip
 Partial Public Class FS_Installer
     Inherits System.Windows.Forms.Form
 
-#Region "Definitions"
-
-#End Region
-
 #Region "File & Folder methods"
 
     Friend Function WriteTextFile(ByVal sPath As String, ByRef sFile As String, _
@@ -359,14 +355,11 @@ Partial Public Class FS_Installer
 
     Friend Function BackupFile(ByRef sPath As String) As Boolean
 
-        Dim sPathBak As String
-
         Try
             ' An empty path counts as success with nothing done. An existing .bak is overwritten.
             If sPath <> "" Then
                 If My.Computer.FileSystem.FileExists(sPath) Then
-                    sPathBak = sPath & ".bak"
-                    My.Computer.FileSystem.CopyFile(sPath, sPathBak, True)
+                    My.Computer.FileSystem.CopyFile(sPath, sPath & ".bak", True)
                 End If
             End If
             Return True
@@ -487,7 +480,6 @@ Partial Public Class FS_Installer
 
         Dim i As Integer
         Dim j As Integer
-        Dim bFound As Boolean = False
 
         ' check if FS9.cfg or FSX.cfg exists at various locations in case shell paths are screwed up and return full path if found
 
@@ -635,7 +627,7 @@ Partial Public Class FS_Installer
                 Next
 
                 ' 1 only if at least one usable path was found.
-                GetAircraftTopFolders = IIf(listACTopFolders.Count > 0, 1, 0)
+                GetAircraftTopFolders = If(listACTopFolders.Count > 0, 1, 0)
 
             End If
 

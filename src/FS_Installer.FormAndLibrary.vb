@@ -343,8 +343,6 @@ Partial Public Class FS_Installer
     End Sub
 
     Private Sub RestorePrevious()
-        Dim sFolder_temp As String
-
         'Restore previous installation
         If (FolderExists(sFolder_bak, False)) Then
             ProgressBar.UpdateProgressBar(-1, -1, "Restoring installation")
@@ -365,8 +363,7 @@ Partial Public Class FS_Installer
 
             'SWS Files
             DeleteFolder(sFolder_Install & "\SWS", False)
-            sFolder_temp = sFolder_bak & "\SWS"
-            CopyFiles(sFolder_temp, sFolder_SWS, "*.*", False)
+            CopyFiles(sFolder_bak & "\SWS", sFolder_SWS, "*.*", False)
 
             ProgressBar.IncProgressBar(1)
         End If
@@ -516,7 +513,7 @@ Partial Public Class FS_Installer
             End If
         End If
 
-        If (sPath = "") Then MsgBox("Unable to locate " & IIf(rbFSX.Checked, VER_FSX, VER_FS9).ToString & " Scenery Library")
+        If (sPath = "") Then MsgBox("Unable to locate " & If(rbFSX.Checked, VER_FSX, VER_FS9) & " Scenery Library")
 
         FindSceneryLibrary = sPath
 
@@ -615,7 +612,7 @@ Partial Public Class FS_Installer
                     sFile = vbCrLf & "[Area." & Format(iArea_Max + 1, "#000") & "]" & vbCrLf &
                             "Title=" & sName & vbCrLf &
                             "Local=" & sLocal & vbCrLf &
-                            "Active=" & IIf(bEnable, "TRUE", "FALSE").ToString & vbCrLf &
+                            "Active=" & If(bEnable, "TRUE", "FALSE") & vbCrLf &
                             "Required=FALSE" & vbCrLf &
                             "Layer=" & (iLayer_Max + 1).ToString & vbCrLf
                     If (WriteTextFile(sPath, sFile, True, Nothing)) Then

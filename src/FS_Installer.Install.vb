@@ -118,10 +118,10 @@ Partial Public Class FS_Installer
                 If bCYYJ AndAlso bInstalled_VicPlus_V7 Then
                     If (sVer = VER_FSX) Or (sVer = VER_PV1) Then
                         Dim sFolder_VicPlus_Scenery As String
-                        If My.Computer.FileSystem.GetFiles(sPath_Installed_VicPlus_V7 & "\VicPlus Higher Priority",
+                        If My.Computer.FileSystem.GetFiles(sPath_Installed_VicPlus_V7 & "\" & TOPFOLDER_VICPLUS,
                                                             FileIO.SearchOption.SearchAllSubDirectories, "CVX_CYYJ_Flatten.bgl").Count > 0 Then
                             If MsgBox("Victoria+ FX Ver. 7 still contains an earlier version of CYYJ. This may unnecessarily consume system resources.  Would you like that version of CYYJ deleted from Vic+?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                                sFolder_VicPlus_Scenery = sPath_Installed_VicPlus_V7 & "\VicPlus Higher Priority\scenery"
+                                sFolder_VicPlus_Scenery = sPath_Installed_VicPlus_V7 & "\" & TOPFOLDER_VICPLUS & "\scenery"
                                 DeleteCYYJFromVicPlus(sFolder_VicPlus_Scenery, sPath_Installed_VicPlus_V7)
                                 ' Runs after the deletions so that wide patterns such as obj_*.bgl
                                 ' do not remove the update files just copied.
@@ -136,8 +136,7 @@ Partial Public Class FS_Installer
                 sMsg = ADDON_NAME & " for " & sVer_Name & " has been installed succesfully. " & sMsg & vbCrLf & vbCrLf & "All installed textures are mipmapped. This may lead to a less-than-ideal display of certain items, in particluar, ground polys and, in some cases, also static aircraft.  (But, be aware that mixing mipped and non-mipped - other than for ground polys - may result in the ""blurries"" on some systems, particularly with FS9.  Should this happen, simply re-install without deleting mipmaps or restore the mipmapped textures from the Mipmaps Backup folder)" & vbCrLf & vbCrLf & "Would you like to remove mipmaps from some or all textures?"
 
                 If MsgBox(sMsg, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                    Dim processKillMipmaps As Process = Nothing
-                    processKillMipmaps = New Process()
+                    Dim processKillMipmaps As New Process()
                     Try
                         processKillMipmaps.StartInfo.FileName = sFolder_Install & "\KillMipmaps.exe"
                         processKillMipmaps.StartInfo.UseShellExecute = False

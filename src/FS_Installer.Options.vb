@@ -85,7 +85,6 @@ Partial Public Class FS_Installer
 
             Call ChooseFolder(tbPath_Install, sFolder, True)
 
-        Else
         End If
 
         If tbPath_Install.Text <> "" Then
@@ -202,7 +201,6 @@ Partial Public Class FS_Installer
         ' Any other sender skips the dialog and only validates and stores the current text.
         If sender Is btnPath_AC Then
             Call ChooseFolder(tbPath_AC, tbPath_AC.Text, False)
-        Else
         End If
 
         If Not tbPath_AC.Text = "" Then
@@ -219,7 +217,6 @@ Partial Public Class FS_Installer
                     End Try
                 End If
             End If
-        Else
         End If
 
         If Not tbPath_AC.Text = "" Then
@@ -279,11 +276,8 @@ Partial Public Class FS_Installer
                             End If
                         End If
                     End If
-                Else
                 End If
-            Else
             End If
-        Else
         End If
     End Sub
 
@@ -579,10 +573,8 @@ Partial Public Class FS_Installer
 
     Private Function ConfirmInstall() As Boolean
         Dim bAddOn_Certain As Boolean
-        Dim sAddOn As String
         Dim sMsg As String
         Dim sMsgAddOns As String
-        Dim iRes As Integer
 
         ' The progress maximum starts from the base count on every confirmation.
         pbMax = PB_COUNT_BASE
@@ -625,13 +617,10 @@ Partial Public Class FS_Installer
                 ' Two or more checked and enabled custom AI sets that match mean duplicate
                 ' parking. No cancels the whole install.
                 If iCount > 1 Then
-                    iRes = MsgBox("You have selected two or more sets of AI that essentially duplicate each other (variations of """ & sAI_DUP_s & """).  Some AI aircraft may not park where expected. Continue with install?", MsgBoxStyle.YesNo)
-                    If iRes = vbNo Then Return False
+                    If MsgBox("You have selected two or more sets of AI that essentially duplicate each other (variations of """ & sAI_DUP_s & """).  Some AI aircraft may not park where expected. Continue with install?", MsgBoxStyle.YesNo) = vbNo Then Return False
                 End If
             Next
         End If
-
-        sAddOn = vbCrLf & "  - to be updated"
 
         sMsg = "Please confirm that " & AIRPORT & " "
 
@@ -639,7 +628,7 @@ Partial Public Class FS_Installer
         If rbNew.Checked Then
             sMsg &= "(" & VERSION & ") for " & sVer_Name & " is to be installed in folder """ & tbPath_Install.Text & """"
         Else
-            sMsg &= "in folder """ & tbPath_Install.Text & """ is:" & sAddOn
+            sMsg &= "in folder """ & tbPath_Install.Text & """ is:" & vbCrLf & "  - to be updated"
         End If
 
         sMsgAddOns = ""
@@ -675,7 +664,6 @@ Partial Public Class FS_Installer
                                     ' PNW is offered only outside FS9.
                                     If Not sVer = VER_FS9 And rbPNW.Checked Then
                                         sMsgAddOns = rbPNW.Text
-                                    Else
                                     End If
                                 End If
                             End If

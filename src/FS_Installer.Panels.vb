@@ -78,9 +78,9 @@ Partial Public Class FS_Installer
         chkEVI.Visible = bEVI And rbCompatibility_Multiple.Checked And rbFS9.Checked
 
         ' keep these in sync for positioning
-        rbUT.Text = IIf(rbFS9.Checked, "UT - Can/Aka", "UTX - Canada").ToString
+        rbUT.Text = If(rbFS9.Checked, "UT - Can/Aka", "UTX - Canada")
         chkUT.Text = rbUT.Text
-        rbVanPlus.Text = IIf(rbFS9.Checked, "Vancouver+", "Van+ (no PNW)").ToString
+        rbVanPlus.Text = If(rbFS9.Checked, "Vancouver+", "Van+ (no PNW)")
         chkVanPlus.Text = rbVanPlus.Text
 
         nX = Font.Height \ 2

@@ -17,8 +17,7 @@ Partial Public Class FS_Installer
       tbPath_Install.Text = sPath_Install
       If sPath_Install = "" Then
          sVersion = AIRPORT & " for " & sVer_Name
-         sPath_Search = "Addon Scenery"
-         sPath_Search = tbPath_FS.Text & "\" & sPath_Search
+         sPath_Search = tbPath_FS.Text & "\Addon Scenery"
 
          Try
             If rbUpdate.Checked Then
@@ -115,7 +114,6 @@ Partial Public Class FS_Installer
       Dim bUpdate As Boolean = Not rbNew.Checked 'if this is true, we're trying to update
 
       sPrevFolder = ""
-      sPath_Update = tbPath_Install.Text
       If tbPath_Install.Text = "" Then Return tbPath_Install.Text
 
       '>>> Check for unacceptable & inappropriate installation folder choices
