@@ -483,15 +483,15 @@ Partial Public Class FS_Installer
 
         ' check if FS9.cfg or FSX.cfg exists at various locations in case shell paths are screwed up and return full path if found
 
-        Dim sVer As String = ""
+        Dim sSimName As String = ""
         If rbFS9.Checked Then
-            sVer = VER_FS9
+            sSimName = VER_FS9
         ElseIf rbFSX.Checked Then
-            sVer = VER_FSX
+            sSimName = VER_FSX
         ElseIf rbPv1.Checked Then
-            sVer = "Prepar3D"
+            sSimName = "Prepar3D"
         ElseIf rbPv2.Checked Then
-            sVer = "Prepar3D v2"
+            sSimName = "Prepar3D v2"
         End If
 
         ' get possible locations for cfg file
@@ -536,9 +536,9 @@ Partial Public Class FS_Installer
                 If rbFS9.Checked Or rbFSX.Checked Then
                     ' FS9 and FSX name the cfg after the version, e.g. "Microsoft\FSX\FSX.cfg".
                     ' Both Prepar3D versions use "Prepar3D.cfg" under their own version folder.
-                    GetCfgFilePath = GetCfgFilePath & "Microsoft\" & sVer & "\" & sVer & ".cfg"
+                    GetCfgFilePath = GetCfgFilePath & "Microsoft\" & sSimName & "\" & sSimName & ".cfg"
                 Else
-                    GetCfgFilePath = GetCfgFilePath & "Lockheed Martin\" & sVer & "\Prepar3D.cfg"
+                    GetCfgFilePath = GetCfgFilePath & "Lockheed Martin\" & sSimName & "\Prepar3D.cfg"
                 End If
 
 

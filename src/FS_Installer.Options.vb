@@ -293,13 +293,13 @@ Partial Public Class FS_Installer
 
         'AI\Traffic v1.0\Aircraft
         Dim sCategory_Array() As String = Split(sCategory, "|")
-        Dim folder_path As String
+        Dim sFolder_Aircraft As String
 
         If sCategory_Array.Count > 1 Then
-            folder_path = sFolder_Archive & "\AI\" & sCategory_Array(1).Trim & "\Aircraft"
+            sFolder_Aircraft = sFolder_Archive & "\AI\" & sCategory_Array(1).Trim & "\Aircraft"
 
-            If (bEnable Or chkSaveAll.Checked) And FolderExists(folder_path, False) Then
-                For Each sACFolder_Dir In My.Computer.FileSystem.GetDirectories(folder_path, FileIO.SearchOption.SearchTopLevelOnly)
+            If (bEnable Or chkSaveAll.Checked) And FolderExists(sFolder_Aircraft, False) Then
+                For Each sACFolder_Dir In My.Computer.FileSystem.GetDirectories(sFolder_Aircraft, FileIO.SearchOption.SearchTopLevelOnly)
                     For Each sTopFolder In listACTopFolders
                         sTopFolder_n = Path.GetFileName(sACFolder_Dir)
 
